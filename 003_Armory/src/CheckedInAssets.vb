@@ -1,0 +1,2 @@
+Partial Class CheckedInAssets
+End Class

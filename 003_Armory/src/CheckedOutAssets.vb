@@ -1,0 +1,2 @@
+Partial Class CheckedOutAssets
+End Class

@@ -5,11 +5,11 @@ Namespace Logger
     Public Class GUILogger
         Inherits Logger
         Private Const MAX_LOG_ENTRIES As Int32 = 200
-        Private mLogListView As Windows.Forms.ListView
+        Private mLogListView As System.Windows.Forms.ListView
 
         Private mAutoScroll As Boolean = True
         '---[ PUBLIC: CTOR ]----------------------------------------------------------------------------------------------------------------------
-        Public Sub New(ByVal LogLevel As LogLevel, ByVal LogListView As Windows.Forms.ListView)
+        Public Sub New(ByVal LogLevel As LogLevel, ByVal LogListView As System.Windows.Forms.ListView)
             MyBase.New(LogLevel)
 
             Dim ColNames() As String = {"Timestamp", "Level", "Message"}
@@ -19,11 +19,11 @@ Namespace Logger
             ' Replaces whatever columns the ListView had with Timestamp, Level and Message.
             mLogListView.Columns.Clear()
             For Col As Int32 = 0 To ColNames.Length - 1
-                mLogListView.Columns.Add(ColNames(Col), ColWidths(Col), Windows.Forms.HorizontalAlignment.Left)
+                mLogListView.Columns.Add(ColNames(Col), ColWidths(Col), System.Windows.Forms.HorizontalAlignment.Left)
             Next
             mLogListView.FullRowSelect = True
             mLogListView.GridLines = True
-            mLogListView.View = Windows.Forms.View.Details
+            mLogListView.View = System.Windows.Forms.View.Details
         End Sub
 
         '---[ PUBLIC: METHODS ]-------------------------------------------------------------------------------------------------------------------
@@ -97,7 +97,7 @@ Namespace Logger
 
                     ' Shows no year, unlike the file and trace timestamps.
                     Dim SubItems() As String = {Timestamp.ToString("MM/dd HH:mm:ss"), Level.ToString(), Message}
-                    Dim lvi As New Windows.Forms.ListViewItem(SubItems)
+                    Dim lvi As New System.Windows.Forms.ListViewItem(SubItems)
                     lvi.BackColor = Color
                     mLogListView.Items.Add(lvi)
 

@@ -58,5 +58,12 @@ Namespace Utility
 
             Return UInt16Array
         End Function
+
+        ''' <summary>Returns the SQL Server connection string with its connect timeout set to Seconds</summary>
+        Public Function SetSqlConnectTimeout(ByVal ConnectionString As String, ByVal Seconds As Int32) As String
+            Dim Builder As New System.Data.SqlClient.SqlConnectionStringBuilder(ConnectionString)
+            Builder.ConnectTimeout = Seconds
+            Return Builder.ConnectionString
+        End Function
     End Module
 End Namespace

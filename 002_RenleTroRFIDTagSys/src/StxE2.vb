@@ -9,7 +9,7 @@ Public Class StxE2
     ''' Stores the frame before signalling, so a waiter released by the event reads the new frame.
     ''' </summary>
     Class RxPayloadEvent
-        Public [Event] As New Threading.ManualResetEvent(False)
+        Public [Event] As New System.Threading.ManualResetEvent(False)
         Public RxFrame As StxE2Frame = Nothing
         Public Sub [Set](RxFrame As StxE2Frame)
             Me.RxFrame = RxFrame

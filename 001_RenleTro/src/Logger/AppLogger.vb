@@ -4,9 +4,9 @@ Namespace Logger
     ''' Process-wide registry of loggers. Every message goes to each registered logger, and each
     ''' logger applies its own level filter.
     ''' </summary>
-    Public NotInheritable Class AppLogger
-        Private Shared mLoggerList As Generic.List(Of Logger)
-        Shared Sub New()
+    Public Module AppLogger
+        Private mLoggerList As Generic.List(Of Logger)
+        Sub New()
             mLoggerList = New Generic.List(Of Logger)
             ' Starts with a debug logger and a file logger, both at Error. Call Clear first to
             ' replace them.
@@ -14,13 +14,13 @@ Namespace Logger
             mLoggerList.Add(New FileLogger(LogLevel.Error))
         End Sub
 
-        Public Shared Sub Clear()
+        Public Sub Clear()
             SyncLock mLoggerList
                 mLoggerList.Clear()
             End SyncLock
         End Sub
 
-        Public Shared Sub Add(ByVal Logger As Logger)
+        Public Sub Add(ByVal Logger As Logger)
             SyncLock mLoggerList
                 ' Prevents duplicate entries, so the same logger instance is never called twice
                 ' for one message.
@@ -30,7 +30,7 @@ Namespace Logger
             End SyncLock
         End Sub
 
-        Public Shared Sub Remove(ByVal Logger As Logger)
+        Public Sub Remove(ByVal Logger As Logger)
             SyncLock mLoggerList
                 If mLoggerList.Contains(Logger) Then
                     mLoggerList.Remove(Logger)
@@ -38,7 +38,7 @@ Namespace Logger
             End SyncLock
         End Sub
 
-        Public Shared Sub LogMsg(ByVal Level As LogLevel, ByVal Fmt As String, ByVal ParamArray Params() As Object)
+        Public Sub LogMsg(ByVal Level As LogLevel, ByVal Fmt As String, ByVal ParamArray Params() As Object)
             ' The lock is held while every logger writes. This stops Add, Remove or Clear from
             ' changing the list during enumeration, at the cost of making them wait.
             SyncLock mLoggerList
@@ -53,13 +53,13 @@ Namespace Logger
             End SyncLock
         End Sub
 
-        Public Shared Sub LogMsgUncond(ByVal Level As LogLevel, ByVal Fmt As String, ByVal ParamArray Params() As Object)
+        Public Sub LogMsgUncond(ByVal Level As LogLevel, ByVal Fmt As String, ByVal ParamArray Params() As Object)
             SyncLock mLoggerList
                 For Each Logger As Logger In mLoggerList
                     Logger.LogMsgUncond(Level, Fmt, Params)
                 Next
             End SyncLock
         End Sub
-    End Class
+    End Module
 
 End Namespace

@@ -260,15 +260,16 @@ Public Class DBManager
                                     If _dc.ColumnName.ToUpper = "ROWTRANSFERRED" Then
                                         SQLStr = SQLStr + _dc.ColumnName + " = 1, '"
                                     Else
-                                        SQLStr = SQLStr + _dc.ColumnName + " = '" + EscapeSqlValue(_dr(_dc.ColumnName).ToString) + ", '"
+                                        SQLStr = SQLStr + _dc.ColumnName + " = '" + EscapeSqlValue(_dr(_dc.ColumnName).ToString) + "', "
                                     End If
                                 End If
                             Next
-                            SQLStr = SQLStr & SQLStr.Substring(0, SQLStr.Length - 2)
-                            SQLStr = SQLStr + " Where TagID = '" + EscapeSqlValue(_dr("TagID").ToString) + "'"
+                            SQLStr = SQLStr.Substring(0, SQLStr.Length - 3)
+                            SQLStr = SQLStr + " Where UserID = '" + EscapeSqlValue(_dr("UserID").ToString) + "'"
                             DBM.DA.ExecuteNonQuery(SQLStr)
                         Else
                             ' do an insert (copy to main db and set flag in local db'
+                            ValuesStr = ""
                             SQLStr = "Insert Into " + TableName + " ("
                             For Each _dc As DataColumn In _dr.Table.Columns
                                 If _dc.ColumnName <> "_ID" Then
@@ -355,12 +356,13 @@ Public Class DBManager
                                     End If
                                 End If
                             Next
-                            SQLStr = SQLStr & SQLStr.Substring(0, SQLStr.Length - 2)
+                            SQLStr = SQLStr.Substring(0, SQLStr.Length - 3)
                             SQLStr = SQLStr + " Where TagID = '" + EscapeSqlValue(_dr("TagID").ToString) + "'"
                             DBM.DA.ExecuteNonQuery(SQLStr)
                             ValuesStr = ""
                         Else
                             ' do an insert (copy to main db and set flag in local db'
+                            ValuesStr = ""
                             SQLStr = "Insert Into " + TableName + " ("
                             For Each _dc As DataColumn In _dr.Table.Columns
                                 If _dc.ColumnName <> "_ID" Then

@@ -78,7 +78,7 @@ Public Class EmployeeRecord
     ''' Every named column must exist in the row, or the lookup throws. A NULL _ID makes CInt throw.
     ''' </summary>
     Public Sub New(ByVal DR As DataRow)
-        Dim DB As New DataAccess(DataAccess.enumDBType.SQLServer, My.Settings.SQLConnectionString, False)
+        Dim DB As DataAccess = If(WORKING_DISCONNECTED, New DataAccess(DataAccess.enumDBType.SQLCompact, "Data Source=" & My.Settings.SQLCEFileLocation & ";", True), New DataAccess(DataAccess.enumDBType.SQLServer, My.Settings.SQLConnectionString, False))
 
         Try
             If DR("FirstName") IsNot Nothing Then FirstName = DR("FirstName").ToString

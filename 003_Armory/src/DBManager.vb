@@ -1671,7 +1671,7 @@ Public Class DBManager
     ''' Formats with DateFmt and wraps the result in single quotes. The default pattern puts the
     ''' month first whatever the current culture.
     ''' </summary>
-    Public Function DateToInsertValue(ByVal DateVal As Date, Optional ByVal DateFmt As String = "MM/dd/yyy hh:mm:ss") As String
+    Public Function DateToInsertValue(ByVal DateVal As Date, Optional ByVal DateFmt As String = "MM/dd/yyy HH:mm:ss") As String
         Return "'" + DateVal.ToString(DateFmt) + "'"
     End Function
 

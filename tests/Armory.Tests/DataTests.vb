@@ -148,4 +148,24 @@ Public Class DataTests
         Assert.Contains("locked", UserSec.Status)
     End Sub
 
+    ''' <summary>
+    ''' Working disconnected, an employee and the qualifications it holds come from the mobile file.
+    ''' </summary>
+    <Fact>
+    Public Sub WorkingDisconnected_GetEmployeeByTagID_ReadsQualificationsFromTheMobileFile()
+        Dim DBM As DBManager = NewMobileDB()
+        Global.Armory.WORKING_DISCONNECTED = True
+        Try
+            Assert.True(DBM.InsertEmployee(New EmployeeRecord With {.FirstName = "Jane", .LastName = "Doe", .TagID = "E0040100000034CD", .EmployeeId = "1001", .Shift = "Day"}))
+            Assert.True(DBM.SaveQualificationDefinition(New QualificationDefinition With {.Description = "Handgun"}))
+            Assert.True(DBM.SaveEmployeeQualification(DBM.GetLastEmployeeIDAdded, 1, #1/2/2024#, #1/2/2099#, "GLK-1001"))
+
+            Dim Emp As EmployeeRecord = DBM.GetEmployeeByTagID("E0040100000034CD")
+            Assert.Equal("Jane Doe - Day", Emp.FullName)
+            Assert.Equal(("Handgun", #1/2/2099#), (Assert.Single(Emp.Qualifications).QualDescription, Emp.Qualifications(0).ExpirationDate))
+        Finally
+            Global.Armory.WORKING_DISCONNECTED = False
+        End Try
+    End Sub
+
 End Class

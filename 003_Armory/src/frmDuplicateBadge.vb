@@ -133,7 +133,7 @@ Public Class frmDuplicateBadge
                     SysMgr.S002Ctrl = mS002Ctrl
                     ' The S002 status label is set to On-Line straight away. The L400 label
                     ' changes only when its StatusChange event arrives.
-                    UpdateS002State(S002Control.ReaderTask.IDLE)
+                    UpdateS002State(S002Controller.ReaderTask.IDLE)
                 Case Else
                     Throw New Exception("Reader Type is unknown")
             End Select
@@ -147,35 +147,35 @@ Public Class frmDuplicateBadge
 #Region "Reader Subroutines and Functions"
 
 
-    Private Sub UpdateL400State(ByVal Status As L400Control.ReaderTask)
+    Private Sub UpdateL400State(ByVal Status As L400Controller.ReaderTask)
         ' The flasher is stopped before the colours are set and started after them. While
         ' scanning, its colours replace the fixed LimeGreen; any other state shows a steady
         ' colour.
-        If Status <> L400Control.ReaderTask.ScanningAuto Then
+        If Status <> L400Controller.ReaderTask.AutoInventory Then
             FlashRFIDScanning(False)
         End If
         Select Case Status
-            Case Is = L400Control.ReaderTask.ScanningAuto
+            Case Is = L400Controller.ReaderTask.AutoInventory
                 tsslReaderStatus.Text = "(( Scanning ))"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
-            Case Is = L400Control.ReaderTask.Error
+            Case Is = L400Controller.ReaderTask.Errored
                 tsslReaderStatus.Text = "Error"
                 tsslReaderStatus.ForeColor = Color.White
                 tsslReaderStatus.BackColor = Color.Red
-            Case Is = L400Control.ReaderTask.GetStatus
+            Case Is = L400Controller.ReaderTask.GetReaderStatus
                 tsslReaderStatus.Text = "Getting Status"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
-            Case Is = L400Control.ReaderTask.IDLE
+            Case Is = L400Controller.ReaderTask.IDLE
                 tsslReaderStatus.Text = "On-Line"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
-            Case Is = L400Control.ReaderTask.Initializing
+            Case Is = L400Controller.ReaderTask.Initializing
                 tsslReaderStatus.Text = "Initializing"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.Yellow
-            Case Is = L400Control.ReaderTask.Stopped
+            Case Is = L400Controller.ReaderTask.Stopped
                 tsslReaderStatus.Text = "Stopped"
                 tsslReaderStatus.ForeColor = Color.White
                 tsslReaderStatus.BackColor = Color.Red
@@ -185,12 +185,12 @@ Public Class frmDuplicateBadge
                 tsslReaderStatus.ForeColor = Color.White
                 tsslReaderStatus.BackColor = Color.Red
         End Select
-        If Status = L400Control.ReaderTask.ScanningAuto Then
+        If Status = L400Controller.ReaderTask.AutoInventory Then
             FlashRFIDScanning(True)
         End If
     End Sub
 
-    Public Sub mL400Ctrl_StatusChange(ByVal sender As L400.L400Controller, ByVal Status As L400.L400Controller.ReaderTask)
+    Public Sub mL400Ctrl_StatusChange(ByVal sender As L400Controller, ByVal Status As L400Controller.ReaderTask)
         Try
             ' Controller events can arrive on a reader thread. BeginInvoke posts them to the UI
             ' thread without blocking the controller.
@@ -205,32 +205,32 @@ Public Class frmDuplicateBadge
     End Sub
 
 
-    Private Sub UpdateS002State(ByVal Status As S002Control.ReaderTask)
-        If Status <> S002Control.ReaderTask.ScanningAuto Then
+    Private Sub UpdateS002State(ByVal Status As S002Controller.ReaderTask)
+        If Status <> S002Controller.ReaderTask.AutoInventory Then
             FlashRFIDScanning(False)
         End If
         Select Case Status
-            Case Is = S002Control.ReaderTask.ScanningAuto
+            Case Is = S002Controller.ReaderTask.AutoInventory
                 tsslReaderStatus.Text = "(( Scanning ))"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
-            Case Is = S002Control.ReaderTask.Error
+            Case Is = S002Controller.ReaderTask.Errored
                 tsslReaderStatus.Text = "Error"
                 tsslReaderStatus.ForeColor = Color.White
                 tsslReaderStatus.BackColor = Color.Red
-            Case Is = S002Control.ReaderTask.GetStatus
+            Case Is = S002Controller.ReaderTask.GetReaderStatus
                 tsslReaderStatus.Text = "Getting Status"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
-            Case Is = S002Control.ReaderTask.IDLE
+            Case Is = S002Controller.ReaderTask.IDLE
                 tsslReaderStatus.Text = "On-Line"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
-            Case Is = S002Control.ReaderTask.Initializing
+            Case Is = S002Controller.ReaderTask.Initializing
                 tsslReaderStatus.Text = "Initializing"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.Yellow
-            Case Is = S002Control.ReaderTask.Stopped
+            Case Is = S002Controller.ReaderTask.Stopped
                 tsslReaderStatus.Text = "Stopped"
                 tsslReaderStatus.ForeColor = Color.White
                 tsslReaderStatus.BackColor = Color.Red
@@ -239,12 +239,12 @@ Public Class frmDuplicateBadge
                 tsslReaderStatus.ForeColor = Color.White
                 tsslReaderStatus.BackColor = Color.Red
         End Select
-        If Status = S002Control.ReaderTask.ScanningAuto Then
+        If Status = S002Controller.ReaderTask.AutoInventory Then
             FlashRFIDScanning(True)
         End If
     End Sub
 
-    Public Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Control.ReaderTask)
+    Public Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Controller.ReaderTask)
         Try
             If InvokeRequired Then
                 BeginInvoke(New S002Controller.StatusChangeDelegate(AddressOf mS002ctrl_StatusChange), Sender, Status)

@@ -241,7 +241,7 @@ Public Class frmEditAsset
                     '
                     mS002Ctrl.Start()
                     Globals.SysMgr.S002Ctrl = mS002Ctrl
-                    UpdateS002State(S002Control.ReaderTask.IDLE)
+                    UpdateS002State(S002Controller.ReaderTask.IDLE)
 
                 Case Else
                     '
@@ -288,41 +288,41 @@ Public Class frmEditAsset
         End Try
     End Sub
 
-    Private Sub UpdateL400State(ByVal Status As L400Control.ReaderTask)
+    Private Sub UpdateL400State(ByVal Status As L400Controller.ReaderTask)
         '
         '   Update visual elements to show the status of the L400 RFID reader
         '
-        If Status <> L400Control.ReaderTask.SCANNING Then
+        If Status <> L400Controller.ReaderTask.AutoInventory Then
             FlashRFIDScanning(False)
         End If
         '
         Select Case Status
-            Case L400.L400Control.ReaderTask.SCANNING
+            Case L400Controller.ReaderTask.AutoInventory
                 tsslReaderStatus.Text = "(( Scanning ))"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.Black
                 tsslReaderStatus.BackColor = System.Drawing.Color.LimeGreen
 
-            Case L400.L400Control.ReaderTask.COMERROR
+            Case L400Controller.ReaderTask.Errored
                 tsslReaderStatus.Text = "Error"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.White
                 tsslReaderStatus.BackColor = System.Drawing.Color.Red
 
-            Case L400.L400Control.ReaderTask.GETTINGSTATUS
+            Case L400Controller.ReaderTask.GetReaderStatus
                 tsslReaderStatus.Text = "Getting Status"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.Black
                 tsslReaderStatus.BackColor = System.Drawing.Color.LimeGreen
 
-            Case L400.L400Control.ReaderTask.IDLE
+            Case L400Controller.ReaderTask.IDLE
                 tsslReaderStatus.Text = "On-Line"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.Black
                 tsslReaderStatus.BackColor = System.Drawing.Color.LimeGreen
 
-            Case L400.L400Control.ReaderTask.INITIALIZING
+            Case L400Controller.ReaderTask.INITIALIZING
                 tsslReaderStatus.Text = "Initializing"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.Black
                 tsslReaderStatus.BackColor = System.Drawing.Color.Yellow
 
-            Case L400.L400Control.ReaderTask.STOPPED
+            Case L400Controller.ReaderTask.STOPPED
                 tsslReaderStatus.Text = "Stopped"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.White
                 tsslReaderStatus.BackColor = System.Drawing.Color.Red
@@ -333,12 +333,12 @@ Public Class frmEditAsset
                 tsslReaderStatus.BackColor = System.Drawing.Color.Red
 
         End Select
-        If Status = L400Control.ReaderTask.SCANNING Then
+        If Status = L400Controller.ReaderTask.AutoInventory Then
             FlashRFIDScanning(True)
         End If
     End Sub
 
-    Public Sub mL400Ctrl_StatusChange(ByVal sender As L400Controller, ByVal Status As L400.L400Control.ReaderTask)
+    Public Sub mL400Ctrl_StatusChange(ByVal sender As L400Controller, ByVal Status As L400Controller.ReaderTask)
         '
         '
         Try
@@ -354,37 +354,37 @@ Public Class frmEditAsset
 
     End Sub
 
-    Private Sub UpdateS002State(ByVal Status As S002Control.ReaderTask)
-        If Status <> S002Control.ReaderTask.SCANNING Then
+    Private Sub UpdateS002State(ByVal Status As S002Controller.ReaderTask)
+        If Status <> S002Controller.ReaderTask.AutoInventory Then
             FlashRFIDScanning(False)
         End If
         Select Case Status
-            Case S002Control.ReaderTask.SCANNING
+            Case S002Controller.ReaderTask.AutoInventory
                 tsslReaderStatus.Text = "(( Scanning ))"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.Black
                 tsslReaderStatus.BackColor = System.Drawing.Color.LimeGreen
 
-            Case S002Control.ReaderTask.COMERROR
+            Case S002Controller.ReaderTask.Errored
                 tsslReaderStatus.Text = "Error"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.White
                 tsslReaderStatus.BackColor = System.Drawing.Color.Red
 
-            Case S002Control.ReaderTask.GETTINGSTATUS
+            Case S002Controller.ReaderTask.GetReaderStatus
                 tsslReaderStatus.Text = "Getting Status"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.Black
                 tsslReaderStatus.BackColor = System.Drawing.Color.LimeGreen
 
-            Case S002Control.ReaderTask.IDLE
+            Case S002Controller.ReaderTask.IDLE
                 tsslReaderStatus.Text = "On-Line"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.Black
                 tsslReaderStatus.BackColor = System.Drawing.Color.LimeGreen
 
-            Case S002Control.ReaderTask.INITIALIZING
+            Case S002Controller.ReaderTask.INITIALIZING
                 tsslReaderStatus.Text = "Initializing"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.Black
                 tsslReaderStatus.BackColor = System.Drawing.Color.Yellow
 
-            Case S002Control.ReaderTask.STOPPED
+            Case S002Controller.ReaderTask.STOPPED
                 tsslReaderStatus.Text = "Stopped"
                 tsslReaderStatus.ForeColor = System.Drawing.Color.White
                 tsslReaderStatus.BackColor = System.Drawing.Color.Red
@@ -395,12 +395,12 @@ Public Class frmEditAsset
                 tsslReaderStatus.BackColor = System.Drawing.Color.Red
 
         End Select
-        If Status = S002Control.ReaderTask.SCANNING Then
+        If Status = S002Controller.ReaderTask.AutoInventory Then
             FlashRFIDScanning(True)
         End If
     End Sub
 
-    Public Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Control.ReaderTask)
+    Public Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Controller.ReaderTask)
         '
         '
         Try

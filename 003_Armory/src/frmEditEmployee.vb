@@ -204,7 +204,7 @@ Public Class frmEditEmployee
                     Globals.SysMgr.S002Ctrl = mS002Ctrl
 
                     ' Shows "On-Line" for S002 immediately, before any status event arrives.
-                    UpdateS002State(S002Control.ReaderTask.Idle)
+                    UpdateS002State(S002Controller.ReaderTask.Idle)
 
                 Case Else
                     Throw New Exception("Reader Type is unknown")
@@ -268,43 +268,43 @@ Public Class frmEditEmployee
 
 #Region "RFID Routines"
     ' These routines handle updating the status of the RFID reader to the display panel
-    Private Sub UpdateL400State(ByVal Status As L400Control.ReaderTask)
+    Private Sub UpdateL400State(ByVal Status As L400Controller.ReaderTask)
         ' Flashing stops before the colours are set, so a stopped timer cannot overwrite them. For
-        ' Tagging it starts at the end and alternates over the LimeGreen set here.
-        If Status <> L400Control.ReaderTask.Tagging Then FlashRFIDScanning(False)
+        ' AutoInventory it starts at the end and alternates over the LimeGreen set here.
+        If Status <> L400Controller.ReaderTask.AutoInventory Then FlashRFIDScanning(False)
         Select Case Status
-            Case L400Control.ReaderTask.Tagging ' 4
+            Case L400Controller.ReaderTask.AutoInventory ' 4
                 Me.tsslReaderStatus.Text = "(( Scanning ))"
                 Me.tsslReaderStatus.ForeColor = Color.Black
                 Me.tsslReaderStatus.BackColor = Color.LimeGreen
 
-            Case L400Control.ReaderTask.Quitting ' 255
+            Case L400Controller.ReaderTask.Errored ' 255
                 Me.tsslReaderStatus.Text = "Error"
                 Me.tsslReaderStatus.ForeColor = Color.White
                 Me.tsslReaderStatus.BackColor = Color.Red
-                ' A Quitting reader is restarted at once. An L400 that reports Off is also
-                ' restarted, while an S002 that is Off is only shown as stopped.
+                ' An Errored reader is restarted at once. An L400 that reports Stopped is also
+                ' restarted, while an S002 that is Stopped is only shown as stopped.
                 mL400Ctrl.Shutdown()
                 mL400Ctrl.Start()
 
 
-            Case L400Control.ReaderTask.GetStatus ' 8
+            Case L400Controller.ReaderTask.GetReaderStatus ' 8
                 Me.tsslReaderStatus.Text = "Getting Status"
                 Me.tsslReaderStatus.ForeColor = Color.Black
                 Me.tsslReaderStatus.BackColor = Color.LimeGreen
 
-            Case L400Control.ReaderTask.Idle ' 0
+            Case L400Controller.ReaderTask.Idle ' 0
                 Me.tsslReaderStatus.Text = "On-Line"
                 Me.tsslReaderStatus.ForeColor = Color.Black
                 Me.tsslReaderStatus.BackColor = Color.LimeGreen
 
 
-            Case L400Control.ReaderTask.Initializing ' 1
+            Case L400Controller.ReaderTask.Initializing ' 1
                 Me.tsslReaderStatus.Text = "Initializing"
                 Me.tsslReaderStatus.ForeColor = Color.Black
                 Me.tsslReaderStatus.BackColor = Color.Yellow
 
-            Case L400Control.ReaderTask.Off ' 254
+            Case L400Controller.ReaderTask.Stopped ' 254
                 Me.tsslReaderStatus.Text = "Stopped"
                 Me.tsslReaderStatus.ForeColor = Color.White
                 Me.tsslReaderStatus.BackColor = Color.Red
@@ -317,7 +317,7 @@ Public Class frmEditEmployee
                 Me.tsslReaderStatus.BackColor = Color.Red
 
         End Select
-        If Status = L400Control.ReaderTask.Tagging Then FlashRFIDScanning(True)
+        If Status = L400Controller.ReaderTask.AutoInventory Then FlashRFIDScanning(True)
     End Sub
 
     Sub mL400Ctrl_StatusChange(ByVal sender As L400Controller, ByVal Status As L400Controller.ReaderTask)
@@ -334,38 +334,38 @@ Public Class frmEditEmployee
         End Try
     End Sub
 
-    Private Sub UpdateS002State(ByVal Status As S002Control.ReaderTask)
-        If Status <> S002Control.ReaderTask.ProcessingCommands Then FlashRFIDScanning(False)
+    Private Sub UpdateS002State(ByVal Status As S002Controller.ReaderTask)
+        If Status <> S002Controller.ReaderTask.AutoInventory Then FlashRFIDScanning(False)
         Select Case Status
-            Case S002Control.ReaderTask.ProcessingCommands ' 5
+            Case S002Controller.ReaderTask.AutoInventory ' 5
                 Me.tsslReaderStatus.Text = "(( Scanning ))"
                 Me.tsslReaderStatus.ForeColor = Color.Black
                 Me.tsslReaderStatus.BackColor = Color.LimeGreen
 
-            Case S002Control.ReaderTask.Fault ' 255
+            Case S002Controller.ReaderTask.Errored ' 255
                 Me.tsslReaderStatus.Text = "Error"
                 Me.tsslReaderStatus.ForeColor = Color.White
                 Me.tsslReaderStatus.BackColor = Color.Red
                 mS002Ctrl.Shutdown()
                 mS002Ctrl.Start()
 
-            Case S002Control.ReaderTask.GetStatus ' 8
+            Case S002Controller.ReaderTask.GetReaderStatus ' 8
                 Me.tsslReaderStatus.Text = "Getting Status"
                 Me.tsslReaderStatus.ForeColor = Color.Black
                 Me.tsslReaderStatus.BackColor = Color.LimeGreen
 
-            Case S002Control.ReaderTask.Idle ' 0
+            Case S002Controller.ReaderTask.Idle ' 0
                 Me.tsslReaderStatus.Text = "On-Line"
                 Me.tsslReaderStatus.ForeColor = Color.Black
                 Me.tsslReaderStatus.BackColor = Color.LimeGreen
 
 
-            Case S002Control.ReaderTask.Initializing ' 1
+            Case S002Controller.ReaderTask.Initializing ' 1
                 Me.tsslReaderStatus.Text = "Initializing"
                 Me.tsslReaderStatus.ForeColor = Color.Black
                 Me.tsslReaderStatus.BackColor = Color.Yellow
 
-            Case S002Control.ReaderTask.Off ' 254
+            Case S002Controller.ReaderTask.Stopped ' 254
                 Me.tsslReaderStatus.Text = "Stopped"
                 Me.tsslReaderStatus.ForeColor = Color.White
                 Me.tsslReaderStatus.BackColor = Color.Red
@@ -376,10 +376,10 @@ Public Class frmEditEmployee
                 Me.tsslReaderStatus.BackColor = Color.Red
 
         End Select
-        If Status = S002Control.ReaderTask.ProcessingCommands Then FlashRFIDScanning(True)
+        If Status = S002Controller.ReaderTask.AutoInventory Then FlashRFIDScanning(True)
     End Sub
 
-    Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Control.ReaderTask)
+    Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Controller.ReaderTask)
         Try
             If Me.InvokeRequired Then
                 Me.BeginInvoke(New S002Controller.StatusChangeDelegate(AddressOf mS002ctrl_StatusChange), Sender, Status)
@@ -757,9 +757,9 @@ Public Class frmEditEmployee
             End If
         Else ' We are using the S002 device
             If strTagID.StartsWith("E005") Then
-                iso15693 = S002Control.Alphabet.Alphabet_I
+                iso15693 = 3
             Else
-                iso15693 = S002Control.Alphabet.Alphabet_AB
+                iso15693 = 0
             End If
             Result = Me.mS002Ctrl.WriteTag(TagID, iso15693, WriteDataArray, cIsISO15693)
         End If

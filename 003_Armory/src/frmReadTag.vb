@@ -173,7 +173,7 @@ Public Class frmReadTag
                     Globals.SysMgr.S002Ctrl = mS002Ctrl
                     ' The S002 path sets its initial Ready display directly so the label starts at
                     ' On-Line.
-                    UpdateS002State(S002Control.ReaderTask.Ready)
+                    UpdateS002State(S002Controller.ReaderTask.Idle)
                 Case Else
 
                     Throw New Exception("Reader Type is unknown")
@@ -192,22 +192,22 @@ Public Class frmReadTag
     End Sub
 
 
-    Private Sub UpdateL400State(ByVal Status As L400Control.ReaderTask)
+    Private Sub UpdateL400State(ByVal Status As L400Controller.ReaderTask)
 
         'Disable Scan flaser if not in AutoScan mode  
-        If Status <> L400Control.ReaderTask.AutoScan Then FlashRFIDScanning(False)
+        If Status <> L400Controller.ReaderTask.AutoInventory Then FlashRFIDScanning(False)
 
 
         ' FlashRFIDScanning(False) runs before this Select so that each case's BackColor is the
         ' final colour. Called afterwards, it would paint every non-scanning state LimeGreen.
         Select Case Status
-            Case L400Control.ReaderTask.AutoScan
+            Case L400Controller.ReaderTask.AutoInventory
                 RFIDReaderState = ReaderState.AutoScan
                 tsslReaderStatus.Text = "(( Scanning ))"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
 
-            Case L400Control.ReaderTask.ErrorState
+            Case L400Controller.ReaderTask.Errored
                 RFIDReaderState = ReaderState.Errored
                 tsslReaderStatus.Text = "Error"
                 tsslReaderStatus.ForeColor = Color.White
@@ -216,26 +216,26 @@ Public Class frmReadTag
                 'Turn RFID on after an error
                 mL400Ctrl.L400Comm.TurnRFOn()
 
-            Case L400Control.ReaderTask.StatusChange
+            Case L400Controller.ReaderTask.GetReaderStatus
                 RFIDReaderState = ReaderState.GetReaderStatus
                 tsslReaderStatus.Text = "Getting Status"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
 
-            Case L400Control.ReaderTask.Ready
+            Case L400Controller.ReaderTask.Idle
                 RFIDReaderState = ReaderState.Idle
                 tsslReaderStatus.Text = "On-Line"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
 
-            Case L400Control.ReaderTask.Initializing
+            Case L400Controller.ReaderTask.Initializing
                 RFIDReaderState = ReaderState.Initializing
                 tsslReaderStatus.Text = "Initializing"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.Yellow
 
 
-            Case L400Control.ReaderTask.Stopped
+            Case L400Controller.ReaderTask.Stopped
                 RFIDReaderState = ReaderState.Stopped
                 tsslReaderStatus.Text = "Stopped"
                 tsslReaderStatus.ForeColor = Color.White
@@ -253,7 +253,7 @@ Public Class frmReadTag
 
 
         ''Re-Enable the Scan flash if necessary
-        If Status = L400Control.ReaderTask.AutoScan Then FlashRFIDScanning(True)
+        If Status = L400Controller.ReaderTask.AutoInventory Then FlashRFIDScanning(True)
     End Sub
 
 
@@ -272,52 +272,52 @@ Public Class frmReadTag
         End Try
     End Sub
 
-    Private Sub UpdateS002State(ByVal Status As S002Control.ReaderTask)
+    Private Sub UpdateS002State(ByVal Status As S002Controller.ReaderTask)
 
 
         'Disable Scan flaser if not in AutoScan mode  
-        If Status <> S002Control.ReaderTask.AutoScan Then FlashRFIDScanning(False)
+        If Status <> S002Controller.ReaderTask.AutoInventory Then FlashRFIDScanning(False)
 
         Select Case Status
 
-            Case S002Control.ReaderTask.AutoScan
+            Case S002Controller.ReaderTask.AutoInventory
                 RFIDReaderState = ReaderState.AutoScan
                 tsslReaderStatus.Text = "(( Scanning ))"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
 
-            Case S002Control.ReaderTask.ErrorState
+            Case S002Controller.ReaderTask.Errored
                 RFIDReaderState = ReaderState.Errored
                 tsslReaderStatus.Text = "Error"
                 tsslReaderStatus.ForeColor = Color.White
                 tsslReaderStatus.BackColor = Color.Red
 
-            Case S002Control.ReaderTask.StatusChange
+            Case S002Controller.ReaderTask.GetReaderStatus
                 RFIDReaderState = ReaderState.GetReaderStatus
                 tsslReaderStatus.Text = "Getting Status"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
 
-            Case S002Control.ReaderTask.Ready
+            Case S002Controller.ReaderTask.Idle
                 RFIDReaderState = ReaderState.Idle
                 tsslReaderStatus.Text = "On-Line"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.LimeGreen
 
-                ' Ready while auto scanning is redisplayed as AutoScan, so the label keeps
-                ' flashing. It recurses only one level, because the AutoScan case does not
+                ' Idle while auto scanning is redisplayed as AutoInventory, so the label keeps
+                ' flashing. It recurses only one level, because the AutoInventory case does not
                 ' recurse.
                 If mS002Ctrl.AutoScanning Then
-                    UpdateS002State(S002Control.ReaderTask.AutoScan)
+                    UpdateS002State(S002Controller.ReaderTask.AutoInventory)
                 End If
 
-            Case S002Control.ReaderTask.Initializing
+            Case S002Controller.ReaderTask.Initializing
                 RFIDReaderState = ReaderState.Initializing
                 tsslReaderStatus.Text = "Initializing"
                 tsslReaderStatus.ForeColor = Color.Black
                 tsslReaderStatus.BackColor = Color.Yellow
 
-            Case S002Control.ReaderTask.Stopped
+            Case S002Controller.ReaderTask.Stopped
                 RFIDReaderState = ReaderState.Stopped
                 tsslReaderStatus.Text = "Stopped"
                 tsslReaderStatus.ForeColor = Color.White
@@ -332,11 +332,11 @@ Public Class frmReadTag
         End Select
 
         'Reenable the ScanFlasher
-        If Status = S002Control.ReaderTask.AutoScan Then FlashRFIDScanning(True)
+        If Status = S002Controller.ReaderTask.AutoInventory Then FlashRFIDScanning(True)
 
     End Sub
 
-    Public Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Control.ReaderTask)
+    Public Sub mS002ctrl_StatusChange(ByVal Sender As S002Controller, ByVal Status As S002Controller.ReaderTask)
         Try
 
             If Me.InvokeRequired Then

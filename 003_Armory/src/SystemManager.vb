@@ -85,7 +85,7 @@ Public Class SystemManager
             End If
             AssetTypes = DBMgr.GetAllAssetTypes
         Catch ex As Exception
-            AppLogger.LogMsgUncond(Logger.LogLevel.FATAL, "Couldn't create new system manager.  DBMGR:  {0}", ex.Message)
+            AppLogger.LogMsgUncond(LogLevel.FATAL, "Couldn't create new system manager.  DBMGR:  {0}", ex.Message)
         End Try
     End Sub
     Private mL400Ctrl As L400Controller = Nothing
@@ -188,7 +188,7 @@ Public Class SystemManager
             ' Nothing.
             Return mAsset
         Catch ex As Exception
-            AppLogger.LogMsgUncond(Logger.LogLevel.ERR, "Error in SystemManeger.REadAssetTag:  {0}", ex.Message)
+            AppLogger.LogMsgUncond(LogLevel.ERR, "Error in SystemManeger.REadAssetTag:  {0}", ex.Message)
         End Try
     End Function
     Public Function ReadEmployeeBadge(ByVal TagID As ULong) As EmployeeRecord
@@ -220,7 +220,7 @@ Public Class SystemManager
             End Select
             Return mEmp
         Catch ex As Exception
-            AppLogger.LogMsgUncond(Logger.LogLevel.ERR, "Error in SystemManeger.ReadEmployeeBadge:  {0}", ex.Message)
+            AppLogger.LogMsgUncond(LogLevel.ERR, "Error in SystemManeger.ReadEmployeeBadge:  {0}", ex.Message)
         End Try
     End Function
 
@@ -274,7 +274,7 @@ Public Class SystemManager
                     mL400Comm.TurnRFOff()
             End Select
         Catch ex As Exception
-            AppLogger.LogMsg(Logger.LogLevel.ERR, "Error in ReadTagData:  ", getFullErrorMessage(ex))
+            AppLogger.LogMsg(LogLevel.ERR, "Error in ReadTagData:  ", getFullErrorMessage(ex))
             ' Unlike the other read methods, errors here are logged and then rethrown.
             Throw New Exception(ex.Message)
         End Try
@@ -348,7 +348,7 @@ Public Class SystemManager
             End If
 
         Catch ex As Exception
-            AppLogger.LogMsgUncond(Logger.LogLevel.ERR, "Error writing tag data:  {0}", ex.Message)
+            AppLogger.LogMsgUncond(LogLevel.ERR, "Error writing tag data:  {0}", ex.Message)
         Finally
             ' The L400 RF is turned off after every write, whether it succeeded or failed, and
             ' whichever reader type is selected.
@@ -433,7 +433,7 @@ Public Class SystemManager
             End If
             Return True
         Catch ex As Exception
-            AppLogger.LogMsg(Logger.LogLevel.ERR, "Error in WriteTagBuffer", getFullErrorMessage(ex))
+            AppLogger.LogMsg(LogLevel.ERR, "Error in WriteTagBuffer", getFullErrorMessage(ex))
             Application.DoEvents()
         End Try
 
@@ -501,7 +501,7 @@ Public Class SystemManager
                 End If
             End If
         Catch ex As Exception
-            AppLogger.LogMsg(Logger.LogLevel.ERR, "Error in SaveAsset", getFullErrorMessage(ex))
+            AppLogger.LogMsg(LogLevel.ERR, "Error in SaveAsset", getFullErrorMessage(ex))
             Throw New Exception("Error in " & New System.Diagnostics.StackFrame().GetMethod().Name & "().", ex)
         End Try
         Return False

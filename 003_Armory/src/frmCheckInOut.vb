@@ -261,7 +261,7 @@ Public Class frmCheckInOut
                             ' disables it as soon as the loop exits.
                             CurrentState = InOrOutState
                             SysMgr.DBMgr.InsertActionLog(emp.FullName & " - " & emp.EmployeeId, "", " Verifies that this user has checked items in or out")
-                            Logger.AppLogger.LogMsgUncond(LogLevel.Logi, SysMgr.CurrentEmployee.FullName & "Verifies that this user has checked items in or out")
+                            AppLogger.LogMsgUncond(LogLevel.Logi, SysMgr.CurrentEmployee.FullName & "Verifies that this user has checked items in or out")
                             Exit Sub
                         Else
                             lblMessage.Text = "Must be a supervisor to authorize this transaction"

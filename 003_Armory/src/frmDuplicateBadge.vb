@@ -492,9 +492,9 @@ Public Class frmDuplicateBadge
             L400IsOn = mL400Ctrl.L400Comm.RFIsOn(L400IsOn)
             If L400IsOn Then L400IsOn = mL400Ctrl.L400Comm.TurnRFOff() 'Turn off RF
             If ISO15693 Then
-                mL400Ctrl.L400Comm.TagSetParam(L400.TagType.ISO15693, 10, 1) 'Set Word address for next operation
+                mL400Ctrl.L400Comm.TagSetParam(TagType.ISO15693, 10, 1) 'Set Word address for next operation
             Else
-                mL400Ctrl.L400Comm.TagSetParam(L400.TagType.ISO15693, 10, 0) 'Set Word address for next operation
+                mL400Ctrl.L400Comm.TagSetParam(TagType.ISO15693, 10, 0) 'Set Word address for next operation
             End If
             L400IsOn = mL400Ctrl.L400Comm.RFIsOn(L400IsOn)
             If Not L400IsOn Then L400IsOn = mL400Ctrl.L400Comm.TurnRFOn 'Turn on RF

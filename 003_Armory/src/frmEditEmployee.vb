@@ -793,7 +793,7 @@ Public Class frmEditEmployee
                 If e.NewValue = CheckState.Checked Then
                     Dim QDef As UserQualification = DirectCast(Me.lvQualifications.Items(e.Index).Tag, UserQualification)
                     Dim frmQD As New frmEmployeeQualDates(QDef)
-                    If frmQD.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    If frmQD.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                         ' Only OK replaces the tag with the dialog's dates. On cancel the item
                         ' still becomes checked and keeps its previous tag.
                         Me.lvQualifications.Items.Item(e.Index).Tag = frmQD.UserQual

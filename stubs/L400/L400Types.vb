@@ -112,15 +112,3 @@ Public Class L400TagReport
         End Get
     End Property
 End Class
-
-Public Module TagDataExtensions
-    ''' <summary>
-    ''' A reversed copy: the UID least significant byte first, as BitConverter reads it.
-    ''' </summary>
-    <System.Runtime.CompilerServices.Extension()>
-    Public Function GetInReverse(ByVal Data() As Byte) As Byte()
-        Dim r() As Byte = CType(Data.Clone(), Byte())
-        Array.Reverse(r)
-        Return r
-    End Function
-End Module

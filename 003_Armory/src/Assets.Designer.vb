@@ -1415,3 +1415,12 @@ Public Class Assets
         End Property
     End Class
 End Class
+
+Namespace AssetsTableAdapters
+    Public Class AssetsAdapter
+        Inherits ReportTableAdapter
+        Public Function Fill(ByVal dataTable As Assets.AssetsDataTable) As Integer
+            Return FillBy(dataTable, "SELECT * FROM Assets ORDER BY AssetType, SerialNumber")
+        End Function
+    End Class
+End Namespace

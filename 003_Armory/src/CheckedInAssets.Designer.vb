@@ -1465,3 +1465,13 @@ Partial Public Class CheckedInAssets
         End Property
     End Class
 End Class
+
+Namespace CheckedInAssetsTableAdapters
+    ''' <summary>Assets with Disposition 'I' (checked in).</summary>
+    Public Class AssetsAdapter
+        Inherits ReportTableAdapter
+        Public Function Fill(ByVal dataTable As CheckedInAssets.AssetsDataTable) As Integer
+            Return FillBy(dataTable, "SELECT * FROM Assets WHERE Disposition = @p0 ORDER BY AssetType, SerialNumber", "I")
+        End Function
+    End Class
+End Namespace

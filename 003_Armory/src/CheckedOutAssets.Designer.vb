@@ -1465,3 +1465,13 @@ Partial Public Class CheckedOutAssets
 		End Property
 	End Class
 End Class
+
+Namespace CheckedOutAssetsTableAdapters
+    ''' <summary>Assets with Disposition 'O' (checked out).</summary>
+    Public Class AssetsAdapter
+        Inherits ReportTableAdapter
+        Public Function Fill(ByVal dataTable As CheckedOutAssets.AssetsDataTable) As Integer
+            Return FillBy(dataTable, "SELECT * FROM Assets WHERE Disposition = @p0 ORDER BY AssetType, SerialNumber", "O")
+        End Function
+    End Class
+End Namespace

@@ -20,6 +20,8 @@ Public Class frmActionLogRpt
             ' configured server.
             rptAL.ActionLogAdapter2.Connection.ConnectionString = My.Settings.SQLConnectionString
             rptAL.ActionLogAdapter2.FillByDate(rptAL.ActionLog1._ActionLog, StartDate, EndDate)
+            ' Without its adapter the preview keeps these rows instead of refilling all dates.
+            rptAL.DataAdapter = Nothing
             rptAL.ShowPreviewDialog()
 
         Catch ex As Exception

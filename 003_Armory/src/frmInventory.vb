@@ -160,7 +160,7 @@ Public Class frmInventory
                 For Each itm As ListViewItem In lvAssets.Items
                     SysMgr.DBMgr.InsertInventoryDetail(itm.SubItems(2).Text, InventoryID)
                 Next
-                Me.DialogResult = Windows.Forms.DialogResult.OK
+                Me.DialogResult = System.Windows.Forms.DialogResult.OK
                 Me.Close()
             End If
         Catch ex As Exception

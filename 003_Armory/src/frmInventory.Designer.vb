@@ -24,7 +24,7 @@ Partial Class frmInventory
     Private Sub InitializeComponent()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.cboLocation = New System.Windows.Forms.ComboBox()
-        Me.llStartReader = New System.Windows.Forms.LinkLabel()
+        Me.btnStartReader = New System.Windows.Forms.Button()
         Me.lblReaderStatus = New System.Windows.Forms.Label()
         Me.lvAssets = New System.Windows.Forms.ListView()
         Me.chType = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
@@ -53,13 +53,14 @@ Partial Class frmInventory
         Me.cboLocation.Size = New System.Drawing.Size(200, 21)
         Me.cboLocation.TabIndex = 1
         '
-        'llStartReader
+        'btnStartReader
         '
-        Me.llStartReader.Location = New System.Drawing.Point(300, 15)
-        Me.llStartReader.Name = "llStartReader"
-        Me.llStartReader.Size = New System.Drawing.Size(70, 13)
-        Me.llStartReader.TabIndex = 2
-        Me.llStartReader.Text = "Start Reader"
+        Me.btnStartReader.Location = New System.Drawing.Point(290, 10)
+        Me.btnStartReader.Name = "btnStartReader"
+        Me.btnStartReader.Size = New System.Drawing.Size(100, 23)
+        Me.btnStartReader.TabIndex = 2
+        Me.btnStartReader.Text = "Start Reader"
+        Me.btnStartReader.UseVisualStyleBackColor = True
         '
         'lblReaderStatus
         '
@@ -130,7 +131,7 @@ Partial Class frmInventory
         Me.ClientSize = New System.Drawing.Size(544, 384)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.cboLocation)
-        Me.Controls.Add(Me.llStartReader)
+        Me.Controls.Add(Me.btnStartReader)
         Me.Controls.Add(Me.lblReaderStatus)
         Me.Controls.Add(Me.lvAssets)
         Me.Controls.Add(Me.lblCount)
@@ -146,7 +147,7 @@ Partial Class frmInventory
     End Sub
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents cboLocation As System.Windows.Forms.ComboBox
-    Friend WithEvents llStartReader As System.Windows.Forms.LinkLabel
+    Friend WithEvents btnStartReader As System.Windows.Forms.Button
     Friend WithEvents lblReaderStatus As System.Windows.Forms.Label
     Friend WithEvents lvAssets As System.Windows.Forms.ListView
     Friend WithEvents chType As System.Windows.Forms.ColumnHeader

@@ -144,7 +144,7 @@ Public Class frmInventory
         End If
     End Sub
 
-    Private Sub llStartReader_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llStartReader.LinkClicked
+    Private Sub btnStartReader_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStartReader.Click
         Try
             SysMgr.EnableRFIDReader()
         Catch ex As Exception

@@ -21,7 +21,7 @@ Public Class frmStartUp
         Dim newInventory As New frmInventory
         Try
             Using newInventory
-                If newInventory.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                If newInventory.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     newInventory.Close()
                 End If
             End Using
@@ -35,7 +35,7 @@ Public Class frmStartUp
         Dim newCheckout As New frmCheckInOut
         Try
             Using newCheckout
-                If newCheckout.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                If newCheckout.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     newCheckout.Close()
                 End If
             End Using
@@ -54,7 +54,7 @@ Public Class frmStartUp
         Try
             Using frmTagAssociation
                 frmTagAssociation.SecUserId = UserSec.CurrentUser._ID
-                If frmTagAssociation.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                If frmTagAssociation.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     frmTagAssociation.Close()
                 End If
             End Using
@@ -69,7 +69,7 @@ Public Class frmStartUp
             Dim ss As New frmSetup
             Using ss
                 ss.SecUserId = UserSec.CurrentUser._ID
-                If ss.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                If ss.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     ' After Setup is accepted, the connection is rechecked. UserSec is rebuilt
                     ' only when the main database is unreachable, while SysMgr is recreated after
                     ' every accepted Setup.
@@ -997,7 +997,7 @@ Public Class frmStartUp
 
     Private Sub btnWorkDisconnected_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnWorkDisconnected.Click
         Try
-            Me.Cursor = Windows.Forms.Cursors.WaitCursor
+            Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
             ' On success the flag is set before Load re-runs, so UserSec is built on the local SQL
             ' Compact file and the user logs in again.
             If SysMgr.DBMgr.CreateSQLCEDatabase(True, True) Then
@@ -1008,7 +1008,7 @@ Public Class frmStartUp
         Catch ex As Exception
             MsgBox(NapexCommon.Utilities.getFullErrorMessage(ex))
         Finally
-            Me.Cursor = Windows.Forms.Cursors.Default
+            Me.Cursor = System.Windows.Forms.Cursors.Default
         End Try
 
     End Sub

@@ -8,8 +8,9 @@ Public Class FileInformation
     Public FileName As String
 End Class
 
+''' <summary>An untyped list of FileInformation, as callers walk it with any loop variable type.</summary>
 Public Class FileList
-    Inherits List(Of FileInformation)
+    Inherits ArrayList
 End Class
 
 Public Class RAPI

@@ -408,7 +408,8 @@ Public Class TdsServer
             Dim kinds(n - 1) As String, scales(n - 1) As Integer
             W.Write(CByte(&H81)) : W.Write(CUShort(n))
             For i = 0 To n - 1
-                Dim vals = rows.Select(Function(row) row(i)).Where(Function(v) v IsNot Nothing AndAlso Not IsDBNull(v)).ToList()
+                Dim col = i
+                Dim vals = rows.Select(Function(row) row(col)).Where(Function(v) v IsNot Nothing AndAlso Not IsDBNull(v)).ToList()
                 kinds(i) = Kind(SafeTypeName(r, i), If(vals.Count > 0, vals(0).GetType(), r.GetFieldType(i)), vals)
                 W.Write(0) : W.Write(CUShort(9))   ' user type; nullable, read/write
                 Select Case kinds(i)
@@ -424,7 +425,7 @@ Public Class TdsServer
                         scales(i) = If(m.Success, CInt(m.Groups(1).Value), If(SafeTypeName(r, i).ToLower().Contains("money"), 4, vals.Select(Function(v) (Decimal.GetBits(CDec(v))(3) >> 16) And 255).DefaultIfEmpty(0).Max()))
                         W.Write(New Byte() {&H6A, 17, 38, scales(i)})
                     Case Else
-                        Dim max = vals.Select(Function(v) If(kinds(i) = "bin", CType(v, Byte()).Length, Text(v).Length * 2)).DefaultIfEmpty(0).Max()
+                        Dim max = vals.Select(Function(v) If(kinds(col) = "bin", CType(v, Byte()).Length, Text(v).Length * 2)).DefaultIfEmpty(0).Max()
                         kinds(i) &= If(max > 8000, "plp", "")
                         W.Write(CByte(If(kinds(i).StartsWith("bin"), &HA5, &HE7)))
                         W.Write(CUShort(If(max > 8000, &HFFFF, 8000)))

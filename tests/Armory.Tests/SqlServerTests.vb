@@ -1,0 +1,125 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Runtime.Serialization
+Imports RenleTro.Data
+Imports SqlServer
+
+''' <summary>
+''' The main (SQL Server) database paths of the program, run through SqlClient against the SQL Server
+''' stand-in, started here on a free loopback port with the main schema script. Each test works on
+''' its own database, which the server creates from the script at the first login.
+''' </summary>
+<Collection("Armory My.Settings")>
+Public Class SqlServerTests
+
+    Private Shared ReadOnly Server As TdsServer = TdsServer.Start(0, Path.Combine(Path.GetTempPath(), "ArmorySql" & Guid.NewGuid.ToString("N")), SchemaScript())
+
+    Private Shared Function SchemaScript() As String
+        Dim Dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until File.Exists(Path.Combine(Dir.FullName, "003_Armory", "src", "Schema", "Armory.sql"))
+            Dir = Dir.Parent
+        Loop
+        Return Path.Combine(Dir.FullName, "003_Armory", "src", "Schema", "Armory.sql")
+    End Function
+
+    ''' <summary>A new database name and the connection string the program would hold for it.</summary>
+    Private Shared Function NewDB(Optional ByRef DBName As String = Nothing, Optional ByVal Port As Integer = 0) As String
+        DBName = "Armory" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Return "Data Source=127.0.0.1," & If(Port = 0, Server.Port, Port) & ";Initial Catalog=" & DBName & ";Persist Security Info=True;User ID=sa;Password=x"
+    End Function
+
+    Private Class SqlManager
+        Inherits SqlConnectionManager
+    End Class
+
+    ''' <summary>frmStartUp's DBConnectionGood, which keeps no state of the form's.</summary>
+    Private Shared Function DBConnectionGood(ByVal ConnString As String) As Boolean
+        Dim Form As Object = FormatterServices.GetUninitializedObject(GetType(frmStartUp))
+        Return GetType(frmStartUp).GetMethod("DBConnectionGood", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Form, {ConnString})
+    End Function
+
+    <Fact>
+    Public Sub DBConnectionGood_TrueOnTheServer_FalseOnAPortWithoutOne()
+        Assert.True(DBConnectionGood(NewDB()))
+        Dim Listener As New TcpListener(IPAddress.Loopback, 0)
+        Listener.Start()
+        Dim FreePort As Integer = CType(Listener.LocalEndpoint, IPEndPoint).Port
+        Listener.Stop()
+        Assert.False(DBConnectionGood(NewDB(Port:=FreePort)))
+    End Sub
+
+    <Fact>
+    Public Sub DBManager_InsertReadUpdateAsset_AndRemoveActionLogKeepsOtherDays()
+        Dim DBM As New DBManager(NewDB())
+        Dim Asset As New AssetRecord With {.Type = "Rifle", .TagID = "E004010000003344", .SerialNumber = "AR-77",
+            .DateCheckedIn = #3/5/2024 10:20:00 AM#, .InspectionDate1 = #2/1/2024#, .InspectionDate2 = #2/2/2024#,
+            .InspectionDate3 = #2/3/2024#, .InserviceDate = #1/15/2020#, .Misc = "it's new"}
+        Dim Reason As String = ""
+        Assert.True(DBM.InsertAssRec(Asset, Reason))
+
+        Dim Back As AssetRecord = DBM.GetAssetByTagID("E004010000003344")
+        Assert.Equal(("Rifle", "AR-77", "I", "it's new", False), (Back.Type, Back.SerialNumber, Back.Disposition, Back.Misc, Back.OOS))
+        Assert.Equal({#3/5/2024 10:20:00 AM#, #2/1/2024#, #1/15/2020#}, {Back.DateCheckedIn, Back.InspectionDate1, Back.InserviceDate})
+
+        Back.Disposition = "O"
+        Back.DateCHeckedOut = #4/6/2024 9:15:00 AM#
+        Back.InspectionDate1 = #4/1/2024#
+        Back.LastUser = New EmployeeRecord
+        Back.CurrentUser = New EmployeeRecord
+        Assert.True(DBM.UpdateAsset(Back))
+        Dim Updated As AssetRecord = DBM.GetAssetByTagID("E004010000003344")
+        Assert.Equal(("O", #4/6/2024 9:15:00 AM#, #4/1/2024#, #3/5/2024 10:20:00 AM#), (Updated.Disposition, Updated.DateCHeckedOut, Updated.InspectionDate1, Updated.DateCheckedIn))
+
+        ' RemoveActionLog deletes one calendar day: today's rows go, yesterday's and tomorrow's stay.
+        Assert.True(DBM.InsertActionLog("admin", "1", "Checked out"))
+        For Each Stamp As Date In {Today.AddMinutes(-1), Today, Today.AddDays(1)}
+            DBM.DA.ExecuteNonQuery("Insert Into ActionLog (TimeStamp, UserID, AssetID, Action) Values (@p0, 'admin', '1', 'dated')", Stamp)
+        Next
+        Assert.Equal(2, DBM.RemoveActionLog(Now))
+        Assert.Equal(2, CInt(DBM.DA.ExecuteScalar("Select Count(*) From ActionLog")))
+    End Sub
+
+    <Fact>
+    Public Sub FailingStatement_ReachesTheCallerAsSqlException()
+        Dim DBM As New DBManager(NewDB())
+        DBM.DA.ExecuteNonQuery("Drop Table AssetTypes")
+        Dim Ex As Exception = Assert.Throws(Of Exception)(Function() DBM.GetAllAssetTypes())
+        Assert.IsType(Of SqlClient.SqlException)(Ex.InnerException)
+        Assert.Contains("AssetTypes", Ex.InnerException.Message, StringComparison.OrdinalIgnoreCase)
+    End Sub
+
+    <Fact>
+    Public Sub SqlConnectionManager_NonQuerySingleItemAndCount()
+        Dim Mgr As New SqlManager
+        Mgr.OpenDatabase(NewDB())
+        Try
+            Assert.True(Mgr.IsOpen)
+            Assert.Equal(1, Mgr.ExecuteNonQuery("Insert Into Locations (LocationName) Values ('Vault')"))
+            Assert.Equal(1, Mgr.ExecuteNonQuery("Insert Into Locations (LocationName) Values ('Range')"))
+            Assert.Equal(2, Mgr.ExecuteNonQuery("Update Locations Set RowTransferred = 1"))
+            Assert.Equal("Range", Mgr.ExecuteSingleItemQuery("Select LocationName From Locations Order By LocationName"))
+            Assert.Null(Mgr.ExecuteSingleItemQuery("Select LocationName From Locations Where LocationName = 'None'"))
+            Assert.Equal(2, Mgr.ExecuteCountQuery("Select Count(*) From Locations Where RowTransferred = 1"))
+            ' A failing statement is logged and gives -1.
+            Assert.Equal(-1, Mgr.ExecuteNonQuery("Insert Into NoSuchTable (X) Values (1)"))
+        Finally
+            Mgr.CloseDatabase()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BackUpDatabase_WritesTheBackupFile()
+        Dim DBName As String = Nothing
+        Dim DBM As New DBManager(NewDB(DBName))
+        Assert.True(DBM.InsertLocation("Vault"))
+        Global.Armory.My.Settings.DBName = DBName
+        Dim Target As String = Path.Combine(Path.GetTempPath(), DBName & ".bak")
+        DBM.BackUpDatabase(Target)
+        Assert.True(File.Exists(Target))
+        Assert.True(New FileInfo(Target).Length > 0)
+        File.Delete(Target)
+    End Sub
+
+End Class

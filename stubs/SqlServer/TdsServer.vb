@@ -79,7 +79,8 @@ Public Class TdsServer
                         cmd.ExecuteNonQuery()
                     Next
                 End Using
-            Catch
+            Catch ex As Exception
+                Console.Error.WriteLine("Creating database {0} from {1} failed: {2}", name, mScript, ex.Message)
                 System.IO.File.Delete(file)
                 Throw
             End Try

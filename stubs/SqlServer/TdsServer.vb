@@ -59,25 +59,23 @@ Public Class TdsServer
         Return Directory.GetFiles(mFolder, "*.db").FirstOrDefault(Function(f) String.Equals(Path.GetFileNameWithoutExtension(f), name, StringComparison.OrdinalIgnoreCase))
     End Function
 
-    Private Shared Function OpenDb(ByVal file As String) As IDbConnection
-        Dim conn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & file)
+    Private Shared Function OpenDb(ByVal file As String) As SqlCeConnection
+        Dim conn As New SqlCeConnection("Data Source=" & file & ";")
         conn.Open()
         Return conn
     End Function
 
-    ''' <summary>Creates a missing database from the schema script: batches split at GO lines and semicolons.</summary>
+    ''' <summary>Creates a missing database from the schema script, run as one batch by the engine.</summary>
     Private Function CreateDb(ByVal name As String) As String
         SyncLock Me
             Dim file = FindDb(name)
             If file IsNot Nothing OrElse mScript Is Nothing Then Return file
             file = Path.Combine(mFolder, name & ".db")
             Try
+                Call New SqlCeEngine("Data Source=" & file & ";").CreateDatabase()
                 Using conn = OpenDb(file), cmd = conn.CreateCommand()
-                    For Each stmt In SplitStatements(System.IO.File.ReadAllText(mScript))
-                        If Regex.IsMatch(stmt, "^(SET|USE)\b", RegexOptions.IgnoreCase) Then Continue For
-                        cmd.CommandText = stmt
-                        cmd.ExecuteNonQuery()
-                    Next
+                    cmd.CommandText = System.IO.File.ReadAllText(mScript)
+                    cmd.ExecuteNonQuery()
                 End Using
             Catch ex As Exception
                 Console.Error.WriteLine("Creating database {0} from {1} failed: {2}", name, mScript, ex.Message)
@@ -105,24 +103,6 @@ Public Class TdsServer
         Return result
     End Function
 
-    ''' <summary>Puts sp_executesql parameter values into the statement as T-SQL literals.</summary>
-    Private Shared Function InlineParams(ByVal sql As String, ByVal params As Dictionary(Of String, Object)) As String
-        Return Regex.Replace(sql, "'(?:[^']|'')*'|""(?:[^""]|"""")*""|\[[^\]]*\]|--[^\n]*|/\*[\s\S]*?\*/|@@\w+|@[\w#$@]+",
-            Function(m) If(m.Value.StartsWith("@") AndAlso params.ContainsKey(m.Value), Literal(params(m.Value)), m.Value))
-    End Function
-
-    Private Shared Function Literal(ByVal v As Object) As String
-        Select Case True
-            Case v Is Nothing OrElse IsDBNull(v) : Return "NULL"
-            Case TypeOf v Is String OrElse TypeOf v Is Guid : Return "'" & v.ToString().Replace("'", "''") & "'"
-            Case TypeOf v Is Boolean : Return If(v, "1", "0")
-            Case TypeOf v Is DateTime : Return "'" & CDate(v).ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture) & "'"
-            Case TypeOf v Is Byte() : Return "X'" & BitConverter.ToString(v).Replace("-", "") & "'"
-            Case TypeOf v Is Double OrElse TypeOf v Is Single : Return CType(v, IFormattable).ToString("R", CultureInfo.InvariantCulture)
-            Case Else : Return Convert.ToString(v, CultureInfo.InvariantCulture)
-        End Select
-    End Function
-
     Private Shared Function Cat(ByVal ParamArray parts As Byte()()) As Byte()
         Return parts.SelectMany(Function(p) p).ToArray()
     End Function
@@ -136,7 +116,8 @@ Public Class TdsServer
         Public Server As TdsServer
         Private mStream As NetworkStream
         Private mPacketSize As Integer = 4096
-        Private mDb As IDbConnection
+        Private mDb As SqlCeConnection
+        Private mParams As Dictionary(Of String, Object)
         Private mDbName As String
         Private ReadOnly mBuf As New MemoryStream
         Private ReadOnly W As New BinaryWriter(mBuf, Encoding.Unicode)
@@ -272,7 +253,9 @@ Public Class TdsServer
                 Done(&HFE, 2, 0, 0)
                 Return
             End Try
-            Dim ok = RunSql(InlineParams(CStr(values(0)), named), True)
+            mParams = named
+            Dim ok = RunSql(CStr(values(0)), True)
+            mParams = Nothing
             W.Write(CByte(&H79)) : W.Write(If(ok, 0, -6))   ' RETURNSTATUS
             Done(&HFE, If(ok, 0, 2), 0, 0)
         End Sub
@@ -368,8 +351,7 @@ Public Class TdsServer
                     Backup(stmt)
                     Done(tok, more, 0, 0)
                 Case "SELECT", "WITH"
-                    Using cmd = mDb.CreateCommand()
-                        cmd.CommandText = stmt
+                    Using cmd = NewCommand(stmt)
                         Using r = cmd.ExecuteReader()
                             Dim rows As New List(Of Object())
                             While r.Read()
@@ -382,14 +364,25 @@ Public Class TdsServer
                         End Using
                     End Using
                 Case Else
-                    Using cmd = mDb.CreateCommand()
-                        cmd.CommandText = stmt
+                    Using cmd = NewCommand(stmt)
                         Dim n = cmd.ExecuteNonQuery()
                         Dim counted = Regex.IsMatch(stmt, "^(INSERT|UPDATE|DELETE)\b", RegexOptions.IgnoreCase)
                         Done(tok, more Or If(counted, &H10, 0), If(counted, &HC3, 0), If(counted, n, 0))
                     End Using
             End Select
         End Sub
+
+        ''' <summary>The engine's command for a statement, with the sp_executesql parameters it names.</summary>
+        Private Function NewCommand(ByVal stmt As String) As SqlCeCommand
+            Dim cmd = mDb.CreateCommand()
+            cmd.CommandText = stmt
+            If mParams IsNot Nothing Then
+                For Each name In Regex.Matches(stmt, "@@?[\w#$@]+").Cast(Of Match)().Select(Function(m) m.Value).Distinct()
+                    If mParams.ContainsKey(name) Then cmd.Parameters.AddWithValue(name, mParams(name))
+                Next
+            End If
+            Return cmd
+        End Function
 
         ''' <summary>BACKUP DATABASE name TO DISK = 'path': a copy of the database file at that path.</summary>
         Private Sub Backup(ByVal stmt As String)

@@ -54,14 +54,15 @@ Public Class SqlServerTests
     Public Sub DBManager_InsertReadUpdateAsset_AndRemoveActionLogKeepsOtherDays()
         Dim DBM As New DBManager(NewDB())
         Dim Asset As New AssetRecord With {.Type = "Rifle", .TagID = "E004010000003344", .SerialNumber = "AR-77",
-            .DateCheckedIn = #3/5/2024 10:20:00 AM#, .InspectionDate1 = #2/1/2024#, .InspectionDate2 = #2/2/2024#,
-            .InspectionDate3 = #2/3/2024#, .InserviceDate = #1/15/2020#, .Misc = "it's new"}
+            .DateCheckedIn = #3/5/2024 10:20:00 AM#, .InspectionDate1 = #2/1/2024 8:00:00 AM#, .InserviceDate = #1/15/2020 9:00:00 AM#,
+            .InspectionDate2 = #2/2/2024 8:00:00 AM#, .InspectionDate3 = #2/3/2024 8:00:00 AM#, .Misc = "it's new"}
         Dim Reason As String = ""
         Assert.True(DBM.InsertAssRec(Asset, Reason))
 
         Dim Back As AssetRecord = DBM.GetAssetByTagID("E004010000003344")
         Assert.Equal(("Rifle", "AR-77", "I", "it's new", False), (Back.Type, Back.SerialNumber, Back.Disposition, Back.Misc, Back.OOS))
-        Assert.Equal({#3/5/2024 10:20:00 AM#, #2/1/2024#, #1/15/2020#}, {Back.DateCheckedIn, Back.InspectionDate1, Back.InserviceDate})
+        Assert.Equal({#3/5/2024 10:20:00 AM#, #2/1/2024 8:00:00 AM#, #1/15/2020 9:00:00 AM#, #1/1/1900#},
+                     {Back.DateCheckedIn, Back.InspectionDate1, Back.InserviceDate, Back.DateCHeckedOut})
 
         Back.Disposition = "O"
         Back.DateCHeckedOut = #4/6/2024 9:15:00 AM#
@@ -85,7 +86,7 @@ Public Class SqlServerTests
     Public Sub FailingStatement_ReachesTheCallerAsSqlException()
         Dim DBM As New DBManager(NewDB())
         DBM.DA.ExecuteNonQuery("Drop Table AssetTypes")
-        Dim Ex As Exception = Assert.Throws(Of Exception)(Function() DBM.GetAllAssetTypes())
+        Dim Ex As Exception = Assert.Throws(Of Exception)(Sub() DBM.GetAllAssetTypes())
         Assert.IsType(Of SqlClient.SqlException)(Ex.InnerException)
         Assert.Contains("AssetTypes", Ex.InnerException.Message, StringComparison.OrdinalIgnoreCase)
     End Sub

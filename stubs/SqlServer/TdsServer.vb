@@ -88,7 +88,7 @@ Public Class TdsServer
     End Function
 
     ''' <summary>Statements of a batch: split at GO lines and at semicolons outside quotes and comments.</summary>
-    Public Shared Function SplitStatements(ByVal sql As String) As List(Of String)
+    Private Shared Function SplitStatements(ByVal sql As String) As List(Of String)
         Dim result As New List(Of String)
         For Each chunk In Regex.Split(sql, "^\s*GO\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
             Dim start = 0
@@ -144,7 +144,8 @@ Public Class TdsServer
                     Loop
                 End Using
             Catch ex As IOException
-            Catch ex As ObjectDisposedException
+            Catch ex As Exception
+                Console.Error.WriteLine("Connection dropped: {0}", ex.Message)
             Finally
                 If mDb IsNot Nothing Then mDb.Dispose()
             End Try

@@ -838,7 +838,7 @@ Public Class frmStartUp
                 Return False
             End If
 
-            If SysMgr.DBMgr.InsertInventoryMaster(InventoryID, "", EmployeeInfo) Then
+            If SysMgr.DBMgr.InsertInventoryMaster(InventoryID, EmployeeInfo, "") Then
                 For Each a As AssetRecord In AssetList
 
                     'Here we'll put in the check for OOS

@@ -16,7 +16,7 @@ Public Class SqlServerTests
 
     Private Shared ReadOnly Server As TdsServer = TdsServer.Start(0, Path.Combine(Path.GetTempPath(), "ArmorySql" & Guid.NewGuid.ToString("N")), SchemaScript())
 
-    Private Shared Function SchemaScript() As String
+    Friend Shared Function SchemaScript() As String
         Dim Dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
         Do Until File.Exists(Path.Combine(Dir.FullName, "003_Armory", "src", "Schema", "Armory.sql"))
             Dir = Dir.Parent

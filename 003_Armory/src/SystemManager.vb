@@ -178,7 +178,7 @@ Public Class SystemManager
                         mAsset = New AssetRecord(TagValue, TagID.ToString("X16"))
                     End If
                 Case ReaderType.L400
-                    If L400Ctrl.L400Comm.ISO15693ReadMultipleBlocks(block, 16, uarray, BitConverter.GetBytes(TagID)) Then
+                    If L400Ctrl.L400Comm.ISO15693ReadMultipleBlocks(block, 16, uarray, BitConverter.GetBytes(TagID).GetInReverse) Then
                         TagValue = UTF_Conv.GetString(uarray)
 
                         mAsset = New AssetRecord(TagValue)
@@ -212,7 +212,7 @@ Public Class SystemManager
                         mEmp = New EmployeeRecord(TagValue)
                     End If
                 Case ReaderType.L400
-                    If L400Ctrl.L400Comm.ISO15693ReadMultipleBlocks(Nothing, 28, uarray, BitConverter.GetBytes(TagID)) Then
+                    If L400Ctrl.L400Comm.ISO15693ReadMultipleBlocks(Nothing, 28, uarray, BitConverter.GetBytes(TagID).GetInReverse) Then
                         TagValue = UTF_Conv.GetString(uarray)
 
                         mEmp = New EmployeeRecord(TagValue)

@@ -194,13 +194,20 @@ Public Class L400Comm
         Return True
     End Function
 
+    ''' <summary>
+    ''' A single block goes as a 4-byte word, most significant byte first, so it is the block's memory
+    ''' reversed (RFID.L400.vb WriteTag and GetUserMemory reverse each block for it).
+    ''' </summary>
     Public Function ISO15693ReadSingleBlock(ByVal Block As Integer, ByRef Data() As Byte, ByVal UID() As Byte) As Boolean
-        Return ISO15693ReadMultipleBlocks(Block, 1, Data, UID)
+        If Not ISO15693ReadMultipleBlocks(Block, 1, Data, UID) Then Return False
+        Array.Reverse(Data)
+        Return True
     End Function
 
     ''' <summary>
-    ''' Data is handed back as a new array of Count blocks. UID runs most significant byte first, as the
-    ''' tag's hex name; Nothing addresses no tag, which only a single tag in the field answers.
+    ''' Data is handed back as a new array of Count blocks of memory as it stands. UID runs most
+    ''' significant byte first, as the tag's hex name; Nothing addresses no tag, which only a single tag
+    ''' in the field answers.
     ''' </summary>
     Public Function ISO15693ReadMultipleBlocks(ByVal FirstBlock As Integer, ByVal Count As Integer, ByRef Data() As Byte, ByVal UID() As Byte) As Boolean
         SyncLock mLock
@@ -216,6 +223,7 @@ Public Class L400Comm
         End SyncLock
     End Function
 
+    ' The word is stored reversed, as ISO15693ReadSingleBlock hands it back.
     Public Function ISO15693WriteSingleBlock(ByVal Block As Integer, ByVal Data() As Byte, ByVal UID() As Byte) As Boolean
         SyncLock mLock
             Dim f As String = TagInRange(UID)
@@ -224,7 +232,9 @@ Public Class L400Comm
             If Block < 0 OrElse (Block + 1) * BLOCK_SIZE > memory.Length OrElse Data Is Nothing OrElse Data.Length < BLOCK_SIZE Then
                 Return Done(StatusCodes.CommandFailed, "Block not available")
             End If
-            Array.Copy(Data, 0, memory, Block * BLOCK_SIZE, BLOCK_SIZE)
+            For i As Integer = 0 To BLOCK_SIZE - 1
+                memory(Block * BLOCK_SIZE + i) = Data(BLOCK_SIZE - 1 - i)
+            Next
             File.WriteAllBytes(f, memory)
             Return True
         End SyncLock

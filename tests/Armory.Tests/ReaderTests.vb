@@ -58,4 +58,40 @@ Public Class ReaderTests
             ctrl.ShutdownWithWait(5000)
         End Try
     End Sub
+
+    ' The simulated S002 reader (stubs/S002Reader) at the far end of a pty whose symlink is Link; this process
+    ' opens the pty through the LD_PRELOAD shim (README).
+    Private Shared Function StartS002(ByVal Link As String) As Process
+        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until Directory.Exists(Path.Combine(root, "stubs"))
+            root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
+        Loop
+        Dim sim As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(root, "stubs/S002Reader/bin/Debug/S002Reader.exe") & """ " & Link) With {.UseShellExecute = False})
+        Assert.True(SpinWait.SpinUntil(Function() File.Exists(Link), 10000), "the S002 simulator did not start")
+        Return sim
+    End Function
+
+    <Fact>
+    Public Sub S002TagReadAndBadgeWrite()
+        Dim field As String = NewField()
+        Dim link As String = Path.Combine(field, "..", Path.GetFileName(field) & ".pty")
+        Dim sim As Process = StartS002(link)
+        Dim sysMgr As New SystemManager()
+        sysMgr.Reader_Type = SystemManager.ReaderType.S002
+        Dim ctrl As New S002Controller(link)
+        ctrl.Start()
+        sysMgr.S002Ctrl = ctrl
+        Try
+            Dim tagFile As String = TagSeen(sysMgr, field)
+
+            ' frmDuplicateBadge.WriteTag: scanning off, then WriteTag from block 0 (the UID does not start E005).
+            ctrl.AutoScanning = False
+            SpinWait.SpinUntil(Function() Not ctrl.AutoScanning, 5000)
+            Assert.True(ctrl.WriteTag(UID, 0, Badge, False))
+            Assert.Equal(Badge, File.ReadAllBytes(tagFile).Take(112).ToArray())
+        Finally
+            ctrl.ShutdownWithWait(5000)
+            sim.Kill()
+        End Try
+    End Sub
 End Class

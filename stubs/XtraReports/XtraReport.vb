@@ -91,17 +91,17 @@ Namespace XtraReports.UI
                 If page Is Nothing OrElse (used + it.Key.HeightF > room AndAlso page.Count > pageStart) Then
                     page = New List(Of KeyValuePair(Of Band, DataRow))
                     pages.Add(page)
-                    used = 0
+                    ' The report header comes before the first page header.
+                    If TypeOf it.Key Is ReportHeaderBand Then page.Add(it)
                     If pageHeader IsNot Nothing Then page.Add(New KeyValuePair(Of Band, DataRow)(pageHeader, it.Value))
                     For Each g As GroupHeaderBand In groups
                         If g Is it.Key Then Exit For
                         If g.RepeatEveryPage AndAlso current.ContainsKey(g) Then page.Add(New KeyValuePair(Of Band, DataRow)(g, current(g)))
                     Next
-                    used = page.Sum(Function(p) p.Key.HeightF)
                     pageStart = page.Count
                 End If
-                page.Add(it)
-                used += it.Key.HeightF
+                If page.Count = 0 OrElse page(0).Key IsNot it.Key Then page.Add(it)
+                used = page.Sum(Function(p) p.Key.HeightF)
                 current(it.Key) = it.Value
             Next
             If pages.Count = 0 Then

@@ -22,7 +22,7 @@ Public Class frmInventorySummary
 
             DBM = New DBManager
 
-            DA = New DataAccess(DataAccess.enumDBType.SQLCE, My.Settings.SQLConnectionString)
+            DA = New DataAccess(DataAccess.enumDBType.MSSQLServer, My.Settings.SQLConnectionString)
 
             Dim allAssets As New List(Of Asset)
             Dim allTotals As New List(Of Totals)

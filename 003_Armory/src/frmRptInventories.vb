@@ -32,7 +32,7 @@ Public Class frmRptInventories
             cboInventories.SelectedIndex = 0
 
         Catch ex As Exception
-            LogMsgUncond(LogLevel.Error, "Error in frmRptActivityByEmployee_Load:  " & ex.Message)
+            AppLogger.LogMsgUncond(LogLevel.Error, "Error in frmRptActivityByEmployee_Load:  " & ex.Message)
         End Try
     End Sub
 
@@ -57,7 +57,7 @@ Public Class frmRptInventories
             rpt.ShowPreviewDialog()
 
         Catch ex As Exception
-            LogMsgUncond(LogLevel.Error, "Error in btnCreateReport_Click:  " & ex.Message)
+            AppLogger.LogMsgUncond(LogLevel.Error, "Error in btnCreateReport_Click:  " & ex.Message)
         End Try
     End Sub
 

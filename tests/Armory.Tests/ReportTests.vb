@@ -171,6 +171,7 @@ Public Class ReportTests
             Assert.DoesNotContain("SN-1", Html)
         End Using
 
+        Global.Armory.Globals.WORKING_DISCONNECTED = False
         Global.Armory.Globals.SysMgr = New SystemManager
         Using ByLocation As New frmLocationReport
             ByLocation.Show()

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Text
-Imports System.Threading
 Imports RenleTro.RFID
 Imports RenleTro.RFID.TagSys
 Imports RenleTro.RFID.TagSys.S002

@@ -20,7 +20,7 @@ Public Class HandheldTests
         Globals.DeskTopDirectory = Path.Combine(Path.GetTempPath(), "ArmoryDesk" & Guid.NewGuid.ToString("N")) & "/"
         Globals.SysMgr = New SystemManager
         Dim Reason As String = ""
-        Assert.True(SysMgr.DBMgr.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = "E004010000005566", .SerialNumber = "R-1",
+        Assert.True(SysMgr.DBMgr.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = "E004010000005566", .SerialNumber = "R-1", .DateCheckedIn = #1/1/2024#,
             .InspectionDate1 = #1/2/2024#, .InspectionDate2 = #1/3/2024#, .InspectionDate3 = #1/4/2024#, .InserviceDate = #1/5/2020#}, Reason))
         Assert.True(SysMgr.DBMgr.InsertEmployee(New EmployeeRecord With {.FirstName = "Ann", .LastName = "Lee", .TagID = "E004010000007788"}))
         SysMgr.DBMgr.DA.ExecuteNonQuery("Insert Into Qualifications (QualDescription) Values ('Rifle Range')")
@@ -58,7 +58,11 @@ Public Class HandheldTests
         File.WriteAllText(DeviceFile("INV_1234_a.xml"), "<?xml version=""1.0""?><Inventory><Asset><TagID>E004010000005566</TagID></Asset></Inventory>")
         ' LoadAssetUpdates reports its count in a message box: it is answered as a user would.
         Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub() SendKeys.Send("{ENTER}")
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                   f.DialogResult = DialogResult.OK
+                               Next
+                           End Sub
         t.Start()
         Run("UpdateFromHandheld")
         t.Stop()

@@ -7,6 +7,7 @@ Namespace Communications
         Public Event DataRx(ByVal sender As ByteStreamIO, ByVal Data() As Byte, ByVal Count As Integer)
 
         Private mStream As IO.Stream = Nothing
+        Private mRxThread As System.Threading.Thread = Nothing
 
         ''' <summary>Opens the link and returns its stream; throws when it cannot.</summary>
         Protected MustOverride Function OpenStream() As IO.Stream
@@ -24,6 +25,7 @@ Namespace Communications
                 mStream = OpenStream()
                 Dim RxThread As New System.Threading.Thread(AddressOf RxThreadMain)
                 RxThread.IsBackground = True
+                mRxThread = RxThread
                 RxThread.Start(mStream)
             Catch ex As Exception
                 Disconnect()
@@ -36,6 +38,9 @@ Namespace Communications
                 CloseStream()
             Catch ex As Exception
             End Try
+            ' The old reader ends before a new link can reuse the port's file number.
+            Dim RxThread As System.Threading.Thread = mRxThread
+            If RxThread IsNot Nothing AndAlso RxThread IsNot System.Threading.Thread.CurrentThread Then RxThread.Join(1000)
         End Sub
 
         Public Function Send(ByVal Data() As Byte, ByVal Count As Integer) As Boolean

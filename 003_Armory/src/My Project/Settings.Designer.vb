@@ -182,7 +182,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(), _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
-         Global.System.Configuration.DefaultSettingValueAttribute("/tmp/armory-s002")> _
+         Global.System.Configuration.DefaultSettingValueAttribute("/tmp/armory/ttyS002")> _
         Public Property S002ComPort() As String
             Get
                 Return CType(Me("S002ComPort"), String)

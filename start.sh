@@ -7,7 +7,7 @@ export ARMORY_RUN=${ARMORY_RUN:-/tmp/armory}
 export ARMORY_RFID_FIELD=${ARMORY_RFID_FIELD:-$ARMORY_RUN/field} ARMORY_HANDHELD=${ARMORY_HANDHELD:-$ARMORY_RUN/handheld} MONO_IOMAP=all
 mkdir -p "$ARMORY_RFID_FIELD" "$ARMORY_HANDHELD"
 [ -f 003_Armory/src/bin/Debug/Armory.exe ] || dotnet build Armory.sln
-bash stubs/SqlServer/start.sh
+bash stubs/SqlServer/start.sh "${ARMORY_SQL_PORT:-14330}"
 [ -f "$ARMORY_RUN/S002Reader.pid" ] && kill "$(cat "$ARMORY_RUN/S002Reader.pid")" 2>/dev/null || true
 sh stubs/S002Reader/start.sh
 run=; [ -n "$DISPLAY" ] || run="xvfb-run -a"

@@ -614,6 +614,7 @@ Public Class DBManager
             End If
 
             MsgBox("All data collected while working disconnected has been transferred to the main database.  " + NumOfRecords.ToString + " records updated.")
+            Return True
         Catch ex As Exception
             AppLogger.LogMsg(Logger.LogLevel.Error, "Error in Sync Routine:  " + getFullErrorMessage(ex))
             Throw New Exception("Error in " + New System.Diagnostics.StackFrame().GetMethod().Name + "().", ex)

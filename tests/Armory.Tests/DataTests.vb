@@ -46,7 +46,7 @@ Public Class DataTests
             For Each Table As String In {"AssetQualXRef", "Assets", "AssetTypes", "EmployeeQualXRef", "Employees", "InventoryDetail", "InventoryMaster", "Qualifications", "TagAssociation", "UserAccessLog", "Users", "ActionLog"}
                 Assert.Equal(0, Ce.ExecuteCountQuery("Select Count(*) From " & Table))
             Next
-            Assert.Equal(1, Ce.ExecuteCountQuery("Select Count(*) From Locations Where LocationName = 'Armory Room' And RowTransferred Is Null"))
+            Assert.Equal(1, Ce.ExecuteCountQuery("Select Count(*) From Locations Where LocationName = 'Armory Room' And RowTransferred = 0"))
             Assert.Equal(1, Ce.ExecuteCountQuery("Select Count(*) From DeletedMobily Where ItemTable = 'Assets'"))
         Finally
             Ce.CloseDatabase()

@@ -123,4 +123,49 @@ Public Class SqlServerTests
         File.Delete(Target)
     End Sub
 
+    ''' <summary>
+    ''' Work disconnected: the mobile file is made and filled from the main database, changes made on it
+    ''' are pending, and Sync Remote Data (SyncMobileToMainDB) sends them back to the main database.
+    ''' </summary>
+    <Fact>
+    Public Sub WorkDisconnected_CopiesTheMainDatabase_AndSyncSendsMobileChangesBack()
+        Global.Armory.My.Settings.SQLConnectionString = NewDB()
+        Global.Armory.My.Settings.SQLCEFileLocation = Path.Combine(Path.GetTempPath(), "ArmorySync" & Guid.NewGuid.ToString("N") & ".sdf")
+        DBTables.Clear()
+        DBTables.AddRange({"AssetQualXRef", "Assets", "AssetTypes", "EmployeeQualXRef", "Employees", "InventoryDetail", "InventoryMaster", "Locations", "Qualifications", "TagAssociation", "Users", "ActionLog"})
+        Dim Main As New DBManager(Global.Armory.My.Settings.SQLConnectionString)
+        Dim Reason As String = ""
+        Assert.True(Main.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = "E004010000009911", .SerialNumber = "AR-9", .DateCheckedIn = #3/5/2024#,
+            .InspectionDate1 = #2/1/2024#, .InspectionDate2 = #2/2/2024#, .InspectionDate3 = #2/3/2024#, .InserviceDate = #1/15/2020#}, Reason))
+        Assert.True(Main.InsertLocation("Vault"))
+
+        Assert.True(Main.CreateSQLCEDatabase(True, True))
+        Dim Mobile As New DBManager("Data Source=" & Global.Armory.My.Settings.SQLCEFileLocation & ";", True)
+        Dim Asset As AssetRecord = Mobile.GetAssetByTagID("E004010000009911")
+        Assert.Equal("AR-9", Asset.SerialNumber)
+        Assert.Equal({"Vault"}, Mobile.GetAllLocations)
+        Assert.False(Mobile.MobileRecordsToTransfer)
+
+        Assert.True(Mobile.InsertLocation("Range"))
+        Assert.True(Mobile.MobileRecordsToTransfer)
+        Asset.Disposition = "O"
+        Asset.LastUser = New EmployeeRecord
+        Asset.CurrentUser = New EmployeeRecord
+        Assert.True(Mobile.UpdateAsset(Asset))
+        ' The sync reports its count in a message box: it is answered as a user would.
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                   f.DialogResult = DialogResult.OK
+                               Next
+                           End Sub
+        t.Start()
+        Assert.True(Mobile.SyncMobileToMainDB)
+        t.Stop()
+
+        Assert.Equal({"Range", "Vault"}, Main.GetAllLocations.OrderBy(Function(x) x).ToArray)
+        Assert.Equal("O", Main.GetAssetByTagID("E004010000009911").Disposition)
+        Assert.False(Mobile.MobileRecordsToTransfer)
+    End Sub
+
 End Class

@@ -112,8 +112,9 @@ Public Class frmDXReports
 
     Private Sub btnActionLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnActionLog.Click
         Try
-            Dim frmAL As New frmActionLogRpt
-            frmAL.ShowDialog()
+            Using frmAL As New frmActionLogRpt
+                frmAL.ShowDialog()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

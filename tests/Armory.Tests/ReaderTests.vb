@@ -8,6 +8,8 @@ Imports RenleTro.RFID.TagSys.L400
 ''' (ARMORY_RFID_FIELD): a tag file put into the field reaches SystemManager's TagRead event, and a badge
 ''' written as frmDuplicateBadge writes it changes the tag file.
 ''' </summary>
+' ARMORY_RFID_FIELD is the whole process's: these run one at a time with the other tests that set it.
+<Collection("Armory My.Settings")>
 Public Class ReaderTests
     Private Const UID As ULong = &HE0040100000012ABUL
 
@@ -59,26 +61,28 @@ Public Class ReaderTests
         End Try
     End Sub
 
-    ' The simulated S002 reader (stubs/S002Reader) at the far end of a pty whose symlink is Link; this process
-    ' opens the pty through the LD_PRELOAD shim (README).
-    Private Shared Function StartS002(ByVal Link As String) As Process
+    ' The simulated S002 reader started as the README starts it (stubs/S002Reader/start.sh), its pty link and pid
+    ' file in Run; this process opens the pty through the LD_PRELOAD shim (tests/Directory.Build.props).
+    Private Shared Sub StartS002(ByVal Run As String)
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until Directory.Exists(Path.Combine(root, "stubs"))
             root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
         Loop
-        Dim sim As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(root, "stubs/S002Reader/bin/Debug/S002Reader.exe") & """ " & Link) With {.UseShellExecute = False})
-        Assert.True(SpinWait.SpinUntil(Function() File.Exists(Link), 10000), "the S002 simulator did not start")
-        Return sim
-    End Function
+        Dim info As New ProcessStartInfo("sh", """" & Path.Combine(root, "stubs/S002Reader/start.sh") & """") With {.UseShellExecute = False}
+        info.EnvironmentVariables("ARMORY_RUN") = Run
+        Using sh As Process = Process.Start(info)
+            Assert.True(sh.WaitForExit(60000) AndAlso sh.ExitCode = 0, "the S002 simulator did not start")
+        End Using
+    End Sub
 
     <Fact>
     Public Sub S002TagReadAndBadgeWrite()
         Dim field As String = NewField()
-        Dim link As String = Path.Combine(field, "..", Path.GetFileName(field) & ".pty")
-        Dim sim As Process = StartS002(link)
+        Dim run As String = field & ".run"
+        StartS002(run)
         Dim sysMgr As New SystemManager()
         sysMgr.Reader_Type = SystemManager.ReaderType.S002
-        Dim ctrl As New S002Controller(link)
+        Dim ctrl As New S002Controller(Path.Combine(run, "ttyS002"))
         ctrl.Start()
         sysMgr.S002Ctrl = ctrl
         Try
@@ -91,7 +95,7 @@ Public Class ReaderTests
             Assert.Equal(Badge, File.ReadAllBytes(tagFile).Take(112).ToArray())
         Finally
             ctrl.ShutdownWithWait(5000)
-            sim.Kill()
+            Process.GetProcessById(CInt(File.ReadAllText(Path.Combine(run, "S002Reader.pid")))).Kill()
         End Try
     End Sub
 End Class

@@ -1,7 +1,8 @@
 -- Schema of the Armory main database (SQL Server). The statements up to DeletedMobily are also
 -- the CreateTable* scripts of "My Project/Resources.resx" that DBManager.CreateSQLCEDatabase runs
 -- to build the mobile SQL Server Compact file; AssetInspectionLog is only in the main database.
--- Change both together: each CreateTable<Name> resource is its statement here without the ';'.
+-- Change both together: each CreateTable<Name> resource is its statement here without the ';', except that
+-- there RowTransferred defaults to 0, so rows made while working disconnected wait for transfer.
 -- Dates are datetime, flags written as 'True'/'False' are bit, flags written as 0/1 are tinyint.
 -- RowTransferred is the last column of every table in DBTables (DBManager's sync relies on it).
 CREATE TABLE AssetQualXRef (_ID int IDENTITY(1,1) PRIMARY KEY, AssetID int NOT NULL, QualID int NOT NULL, RowTransferred tinyint NULL);

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports NapexCommon
-Imports SqlServer
 
 ''' <summary>
 ''' Check in / check out and tag association through their forms' own buttons, on the main database
@@ -9,14 +8,13 @@ Imports SqlServer
 <Collection("Armory My.Settings")>
 Public Class FormTests
 
-    Private Shared ReadOnly Server As TdsServer = TdsServer.Start(0, Path.Combine(Path.GetTempPath(), "ArmoryForms" & Guid.NewGuid.ToString("N")), SqlServerTests.SchemaScript())
     Private ReadOnly Field As String = Path.Combine(Path.GetTempPath(), "ArmoryField" & Guid.NewGuid.ToString("N"))
     Private Const Badge As String = "E004010000007788"
     Private Const Rifle As String = "E004010000005566"
 
     ''' <summary>A new main database, an empty RFID field before the L400 stand-in, and Admin signed in.</summary>
     Public Sub New()
-        Global.Armory.My.Settings.SQLConnectionString = "Data Source=127.0.0.1," & Server.Port & ";Initial Catalog=F" & Guid.NewGuid.ToString("N").Substring(0, 8) & ";User ID=sa;Password=x"
+        Global.Armory.My.Settings.SQLConnectionString = NewDB()
         Global.Armory.My.Settings.ReaderType = "L400"
         Global.Armory.My.Settings.L400IPAddress = "127.0.0.1"
         Globals.WORKING_DISCONNECTED = False

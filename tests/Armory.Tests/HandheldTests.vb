@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Reflection
-Imports SqlServer
 
 ''' <summary>
 ''' Handheld sync through frmStartUp's own steps, on the main database (the SQL Server stand-in) and
@@ -9,13 +8,12 @@ Imports SqlServer
 <Collection("Armory My.Settings")>
 Public Class HandheldTests
 
-    Private Shared ReadOnly Server As TdsServer = TdsServer.Start(0, Path.Combine(Path.GetTempPath(), "ArmoryHH" & Guid.NewGuid.ToString("N")), SqlServerTests.SchemaScript())
     Private ReadOnly Device As String = Path.Combine(Path.GetTempPath(), "ArmoryDevice" & Guid.NewGuid.ToString("N"))
     Private ReadOnly StartUp As New frmStartUp
 
     ''' <summary>A new main database holding one asset, an employee with a qualification and a location; Admin signed in.</summary>
     Public Sub New()
-        Global.Armory.My.Settings.SQLConnectionString = "Data Source=127.0.0.1," & Server.Port & ";Initial Catalog=HH" & Guid.NewGuid.ToString("N").Substring(0, 8) & ";User ID=sa;Password=x"
+        Global.Armory.My.Settings.SQLConnectionString = NewDB()
         Globals.WORKING_DISCONNECTED = False
         Globals.DeskTopDirectory = Path.Combine(Path.GetTempPath(), "ArmoryDesk" & Guid.NewGuid.ToString("N")) & "/"
         Globals.SysMgr = New SystemManager
@@ -56,16 +54,8 @@ Public Class HandheldTests
         File.WriteAllText(DeviceFile("AssetUpdates.XML"), "<Updates><Update><AssetID>" & Asset.AssetID & "</AssetID><MonthlyInspection>" &
                           #6/7/2024#.ToShortDateString & "</MonthlyInspection></Update></Updates>")
         File.WriteAllText(DeviceFile("INV_1234_a.xml"), "<?xml version=""1.0""?><Inventory><Asset><TagID>E004010000005566</TagID></Asset></Inventory>")
-        ' LoadAssetUpdates reports its count in a message box: it is answered as a user would.
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                   f.DialogResult = DialogResult.OK
-                               Next
-                           End Sub
-        t.Start()
-        Run("UpdateFromHandheld")
-        t.Stop()
+        ' LoadAssetUpdates reports its count in a message box.
+        AnsweringDialogs(Sub() Run("UpdateFromHandheld"))
 
         Assert.Equal(#6/7/2024#, SysMgr.DBMgr.GetAssetByTagID("E004010000005566").InspectionDate1)
         Dim Master As DataTable = SysMgr.DBMgr.DA.ExecuteQuery("Select InventoryID, InventoriedBy From InventoryMaster").Tables(0)

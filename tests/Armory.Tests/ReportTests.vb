@@ -1,16 +1,13 @@
 Imports System.Data.SqlClient
 Imports System.IO
 Imports Armory.ActionLogTableAdapters
-Imports SqlServer
 
 ''' <summary>
 ''' The reports as frmDXReports, frmActionLogRpt, frmRptInventories and the HTML report screens run them, against
-''' the SQL Server stand-in started here on a free loopback port; each test works on its own database.
+''' the SQL Server stand-in (MainDatabase); each test works on its own database.
 ''' </summary>
 <Collection("Armory My.Settings")>
 Public Class ReportTests
-
-    Private Shared ReadOnly Server As TdsServer = TdsServer.Start(0, Path.Combine(Path.GetTempPath(), "ArmoryRpt" & Guid.NewGuid.ToString("N")), SchemaScript())
 
     Private Const SeedSql As String =
         "Insert Into Assets (AssetType, TagID, SerialNumber, Disposition, Shift, CurrentUser, CheckedOutFor, CheckedOutLocation, DateOut, OutOfService) Values ('RIFLE', 'E001', 'SN-1', 'O', '12', 'John Doe', 'DUTY', 'Gate 1', '2024-03-05 10:00:00', 0);" &
@@ -33,23 +30,16 @@ Public Class ReportTests
         "Insert Into Locations (LocationName) Values ('Gate 1');" &
         "Insert Into Locations (LocationName) Values ('Range')"
 
-    Private Shared Function SchemaScript() As String
-        Dim Dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until File.Exists(Path.Combine(Dir.FullName, "003_Armory", "src", "Schema", "Armory.sql"))
-            Dir = Dir.Parent
-        Loop
-        Return Path.Combine(Dir.FullName, "003_Armory", "src", "Schema", "Armory.sql")
-    End Function
-
     ''' <summary>Points My.Settings (both ways the program reads it) at a new database holding the seed rows.</summary>
-    Private Shared Sub NewDB()
-        Dim DBName As String = "Armory" & Guid.NewGuid.ToString("N").Substring(0, 8)
+    Private Shared Sub NewSeededDB()
+        Dim DBName As String = Nothing
+        Dim CS As String = NewDB(DBName)
         With Global.Armory.My.Settings
             .DBServerName = "127.0.0.1," & Server.Port
             .DBName = DBName
             .DBUserID = "sa"
             .DBPassWord = "x"
-            .SQLConnectionString = "Data Source=127.0.0.1," & Server.Port & ";Initial Catalog=" & DBName & ";Persist Security Info=True;User ID=sa;Password=x"
+            .SQLConnectionString = CS
         End With
         Using Conn As New SqlConnection(Global.Armory.My.Settings.SQLConnectionString), Cmd As New SqlCommand(SeedSql, Conn)
             Conn.Open()
@@ -59,7 +49,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub ListReports_ShowAllAssets_CheckedInOrOutOnly_AndEmployees()
-        NewDB()
+        NewSeededDB()
         Dim All As New rptAssets
         All.AssetsAdapter1.Connection.ConnectionString = Global.Armory.My.Settings.SQLConnectionString
         Dim Text As String = All.CreateDocumentText()
@@ -89,7 +79,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub InspectionLogs_GroupBySerialNumber_NewestFirst_EachWithItsTypes()
-        NewDB()
+        NewSeededDB()
         Dim Monthly As New rptMthlyAssetInspectionLog
         Dim ta As New taMthlyInspLog
         ta.Connection.ConnectionString = Global.Armory.My.Settings.SQLConnectionString
@@ -111,7 +101,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub ActionLog_ByDateShowsThatDay_AllDatesShowsAll_DeleteByDateRemovesThatDay()
-        NewDB()
+        NewSeededDB()
         Dim ByDate As New rptActionLog
         ByDate.ActionLogAdapter2.Connection.ConnectionString = Global.Armory.My.Settings.SQLConnectionString
         ByDate.ActionLogAdapter2.FillByDate(ByDate.ActionLog1._ActionLog, #3/14/2024#, #3/15/2024#)
@@ -135,7 +125,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub Inventories_AllOrTheOneTakenAtTheListedDate()
-        NewDB()
+        NewSeededDB()
         Dim All As New rptInventory_With_Location
         All.PastInventoriesAdapter1.Connection.ConnectionString = Global.Armory.My.Settings.SQLConnectionString
         All.PastInventoriesAdapter1.Fill(All.InventoryWithLocation1.PastInventories)
@@ -155,7 +145,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub HtmlReports_WriteTheirFiles()
-        NewDB()
+        NewSeededDB()
         Using Summary As New frmInventorySummary
             Summary.Show()
             Dim Html As String = File.ReadAllText(Path.GetTempPath + "CurrentInventory.html")

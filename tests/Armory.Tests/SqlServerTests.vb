@@ -4,31 +4,14 @@ Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Runtime.Serialization
 Imports RenleTro.Data
-Imports SqlServer
 
 ''' <summary>
 ''' The main (SQL Server) database paths of the program, run through SqlClient against the SQL Server
-''' stand-in, started here on a free loopback port with the main schema script. Each test works on
+''' stand-in (MainDatabase) on a free loopback port with the main schema script. Each test works on
 ''' its own database, which the server creates from the script at the first login.
 ''' </summary>
 <Collection("Armory My.Settings")>
 Public Class SqlServerTests
-
-    Private Shared ReadOnly Server As TdsServer = TdsServer.Start(0, Path.Combine(Path.GetTempPath(), "ArmorySql" & Guid.NewGuid.ToString("N")), SchemaScript())
-
-    Friend Shared Function SchemaScript() As String
-        Dim Dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until File.Exists(Path.Combine(Dir.FullName, "003_Armory", "src", "Schema", "Armory.sql"))
-            Dir = Dir.Parent
-        Loop
-        Return Path.Combine(Dir.FullName, "003_Armory", "src", "Schema", "Armory.sql")
-    End Function
-
-    ''' <summary>A new database name and the connection string the program would hold for it.</summary>
-    Private Shared Function NewDB(Optional ByRef DBName As String = Nothing, Optional ByVal Port As Integer = 0) As String
-        DBName = "Armory" & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Return "Data Source=127.0.0.1," & If(Port = 0, Server.Port, Port) & ";Initial Catalog=" & DBName & ";Persist Security Info=True;User ID=sa;Password=x"
-    End Function
 
     Private Class SqlManager
         Inherits SqlConnectionManager
@@ -152,16 +135,10 @@ Public Class SqlServerTests
         Asset.LastUser = New EmployeeRecord
         Asset.CurrentUser = New EmployeeRecord
         Assert.True(Mobile.UpdateAsset(Asset))
-        ' The sync reports its count in a message box: it is answered as a user would.
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                   f.DialogResult = DialogResult.OK
-                               Next
-                           End Sub
-        t.Start()
-        Assert.True(Mobile.SyncMobileToMainDB)
-        t.Stop()
+        ' The sync reports its count in a message box.
+        Dim Synced As Boolean
+        AnsweringDialogs(Sub() Synced = Mobile.SyncMobileToMainDB)
+        Assert.True(Synced)
 
         Assert.Equal({"Range", "Vault"}, Main.GetAllLocations.OrderBy(Function(x) x).ToArray)
         Assert.Equal("O", Main.GetAssetByTagID("E004010000009911").Disposition)

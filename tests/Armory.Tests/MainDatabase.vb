@@ -1,0 +1,41 @@
+Imports System.IO
+Imports SqlServer
+
+''' <summary>
+''' What the Armory tests share: the SQL Server stand-in, started once in-process on a free loopback
+''' port with the main schema script, and a way to answer the program's message boxes.
+''' </summary>
+Friend Module MainDatabase
+
+    Friend ReadOnly Server As TdsServer = TdsServer.Start(0, Path.Combine(Path.GetTempPath(), "ArmorySql" & Guid.NewGuid.ToString("N")), SchemaScript())
+
+    Friend Function SchemaScript() As String
+        Dim Dir As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        Do Until File.Exists(Path.Combine(Dir.FullName, "003_Armory", "src", "Schema", "Armory.sql"))
+            Dir = Dir.Parent
+        Loop
+        Return Path.Combine(Dir.FullName, "003_Armory", "src", "Schema", "Armory.sql")
+    End Function
+
+    ''' <summary>The connection string the program would hold for a new database, which the server creates from the script at its first login.</summary>
+    Friend Function NewDB(Optional ByRef DBName As String = Nothing, Optional ByVal Port As Integer = 0) As String
+        DBName = "Armory" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Return "Data Source=127.0.0.1," & If(Port = 0, Server.Port, Port) & ";Initial Catalog=" & DBName & ";Persist Security Info=True;User ID=sa;Password=x"
+    End Function
+
+    ''' <summary>Runs Work while each modal dialog it opens (a message box) is answered OK, as a user would.</summary>
+    Friend Sub AnsweringDialogs(ByVal Work As Action)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                   f.DialogResult = DialogResult.OK
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            Work()
+        Finally
+            t.Stop()
+        End Try
+    End Sub
+End Module

@@ -4,7 +4,7 @@
 set -e
 cd "$(dirname "$0")"
 export ARMORY_RUN=${ARMORY_RUN:-/tmp/armory}
-export ARMORY_RFID_FIELD=${ARMORY_RFID_FIELD:-$ARMORY_RUN/field} ARMORY_HANDHELD=${ARMORY_HANDHELD:-$ARMORY_RUN/handheld} MONO_IOMAP=all
+export ARMORY_RFID_FIELD=${ARMORY_RFID_FIELD:-$ARMORY_RUN/field} ARMORY_HANDHELD=${ARMORY_HANDHELD:-$ARMORY_RUN/handheld} MONO_IOMAP=all ALSA_CONFIG_PATH=$PWD/stubs/alsa-null.conf
 mkdir -p "$ARMORY_RFID_FIELD" "$ARMORY_HANDHELD"
 [ -f 003_Armory/src/bin/Debug/Armory.exe ] || dotnet build Armory.sln
 bash stubs/SqlServer/start.sh "${ARMORY_SQL_PORT:-14330}"

@@ -465,9 +465,9 @@ Public Class SystemManager
 
     Public Function SaveEmployee(ByVal EmpRec As EmployeeRecord, ByRef MessageBack As String) As Boolean
         Try
-            ' An existing employee with the same tag is updated, not inserted. MessageBack reads
-            ' "Tag In Use" even when that update succeeds.
-            If DBMgr.EmployeeExists(EmpRec.TagID) Then
+            ' A saved employee, or a new one whose tag is in use, is updated by its _ID, so a new
+            ' one with a used tag is refused. MessageBack reads "Tag In Use" even when the update succeeds.
+            If EmpRec.DB_ID > 0 OrElse DBMgr.EmployeeExists(EmpRec.TagID) Then
                 MessageBack = "Tag In Use"
                 If Not DBMgr.UpdateEmployee(EmpRec) Then
                     Return False
@@ -491,7 +491,7 @@ Public Class SystemManager
 
             ' MessageBack is set only by InsertAssRec. A failed update returns False without a
             ' message.
-            If DBMgr.AssetExists(AssRec.TagID) Then
+            If AssRec.AssetID > 0 OrElse DBMgr.AssetExists(AssRec.TagID) Then
                 If DBMgr.UpdateAsset(AssRec) Then
                     Return True
                 End If

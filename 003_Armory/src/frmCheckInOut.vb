@@ -270,6 +270,9 @@ Public Class frmCheckInOut
                     Else
                         lblMessage.Text = "Employee not found for tag ID " & strTagID
                     End If
+                    If Me.RFIDReaderState = ReaderState.Idle Then
+                        Call StartReader()
+                    End If
 
 
                 Case AppState.CheckIn, AppState.CheckOut
@@ -291,7 +294,10 @@ Public Class frmCheckInOut
                         For Each itm As ListViewItem In lvAssets.Items
                             ' The list holds at most one row per tag. A tag scanned again after
                             ' another tag gets past the LastTagID check but is dropped here.
-                            If itm.Text = strTagID Then Exit Sub
+                            If itm.Text = strTagID Then
+                                If RFIDReaderState = ReaderState.Idle Then Call StartReader()
+                                Exit Sub
+                            End If
                         Next
 
                         Select Case InOrOutState

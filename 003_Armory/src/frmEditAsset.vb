@@ -602,7 +602,7 @@ Public Class frmEditAsset
             '
             If CurrentAsset IsNot Nothing Then
                 If CurrentAsset.TagID <> lblTagID.Text Then
-                    If Globals.SysMgr.DBMgr.AssetExists(CurrentAsset.TagID) Then
+                    If Globals.SysMgr.DBMgr.AssetExists(lblTagID.Text) Then
                         MsgBox("Can't save -  This tag already exists", MsgBoxStyle.OkOnly)
                         '
                         ' Don't write
@@ -689,7 +689,7 @@ Public Class frmEditAsset
             '
             '   Save the asset qualifications
             '
-            If Globals.SysMgr.CurrentAsset.AssetID > 1 Then
+            If Globals.SysMgr.CurrentAsset.AssetID > 0 Then
                 AssetId = Globals.SysMgr.CurrentAsset.AssetID
             Else
                 AssetId = Globals.SysMgr.DBMgr.GetLastAssetIDAdded
@@ -884,7 +884,14 @@ Public Class frmEditAsset
                 .SerialNumber = CurrentAsset.SerialNumber
                 .TagID = CurrentAsset.TagID
                 .InspectionType = pInspectionType
-                .InspectionDate = dtpInspectionDate1.Value
+                Select Case pInspectionType
+                    Case "QUARTERLY"
+                        .InspectionDate = dtpInspectionDate2.Value
+                    Case "SEMIANNUAL"
+                        .InspectionDate = dtpInspectionDate3.Value
+                    Case Else
+                        .InspectionDate = dtpInspectionDate1.Value
+                End Select
                 .InspectedById = mSecUserId
                 .TimeStamp = Now
             End With

@@ -623,9 +623,9 @@ Public Class frmEditEmployee
             ' ID those rows use comes from it.
             If Globals.SysMgr.SaveEmployee(CurrentEmployee, errMsg) Then
 
-                ' A DB_ID above 1 keeps its own value; otherwise the ID is taken from
+                ' A saved employee keeps its own DB_ID; a new one takes its ID from
                 ' GetLastEmployeeIDAdded after the save.
-                If CurrentEmployee.DB_ID > 1 Then
+                If CurrentEmployee.DB_ID > 0 Then
                     EmpID = CurrentEmployee.DB_ID
 
                 Else

@@ -11,6 +11,10 @@ Public Class FormTests
     Private ReadOnly Field As String = Path.Combine(Path.GetTempPath(), "ArmoryField" & Guid.NewGuid.ToString("N"))
     Private Const Badge As String = "E004010000007788"
     Private Const Rifle As String = "E004010000005566"
+    Private Const Rifle2 As String = "E004010000005567"
+    Private Const Radio As String = "E004010000006677"
+    Private Const Badge2 As String = "E004010000007789"
+    Private Const Supervisor As String = "E004010000007799"
 
     ''' <summary>A new main database, an empty RFID field before the L400 stand-in, and Admin signed in.</summary>
     Public Sub New()
@@ -39,16 +43,40 @@ Public Class FormTests
         Assert.True(Done())
     End Sub
 
+    ''' <summary>Clicks Open, and once Ready holds for the dialog of type T that it opens, Act works it, as a user would; message boxes are answered OK.</summary>
+    Private Shared Sub InDialog(Of T As Form)(ByVal Open As Button, ByVal Ready As Func(Of T, Boolean), ByVal Act As Action(Of T))
+        Dim Acted As Boolean = False
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim d As T = Application.OpenForms.OfType(Of T).FirstOrDefault
+                                 If d IsNot Nothing AndAlso Not Acted AndAlso Ready(d) Then
+                                     Acted = True
+                                     Act(d)
+                                     d.Close()
+                                 End If
+                             End Sub
+        tmr.Start()
+        AnsweringDialogs(Sub() Open.PerformClick())
+        tmr.Stop()
+    End Sub
+
+    Private Shared Sub StartReaderLink(ByVal Link As LinkLabel)
+        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Link, {New LinkLabelLinkClickedEventArgs(Link.Links(0))})
+    End Sub
+
     <Fact>
     Public Sub CheckInOut_QualifiedEmployeeChecksOutARifleAndBackIn()
         Dim DBM As DBManager = SysMgr.DBMgr
         Assert.True(DBM.InsertEmployee(New EmployeeRecord With {.FirstName = "Ann", .LastName = "Lee", .Shift = "2", .TagID = Badge}))
+        Assert.True(DBM.InsertEmployee(New EmployeeRecord With {.FirstName = "Sam", .LastName = "Ray", .Shift = "1", .EmployeeId = "9", .TagID = Supervisor, .Supervisor = True}))
         Assert.True(DBM.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = Rifle, .SerialNumber = "R-1", .Disposition = "I", .DateCheckedIn = #1/1/2024#,
             .InspectionDate1 = #1/2/2024#, .InspectionDate2 = #1/3/2024#, .InspectionDate3 = #1/4/2024#, .InserviceDate = #1/5/2020#}, ""))
         ' The rifle needs "Rifle Range", which Ann holds until 2030.
         DBM.DA.ExecuteNonQuery("Insert Into Qualifications (QualDescription) Values ('Rifle Range')")
         DBM.DA.ExecuteNonQuery("Insert Into AssetQualXRef (AssetID, QualID) Select a._ID, q.QualID From Assets a, Qualifications q")
         DBM.DA.ExecuteNonQuery("Insert Into EmployeeQualXRef (EmployeeID, QualID, ExpirationDate, DateQualified) Select e._ID, q.QualID, '12/31/2030', '1/1/2024' From Employees e, Qualifications q")
+        Assert.True(DBM.InsertAssRec(New AssetRecord With {.Type = "Radio", .TagID = Radio, .SerialNumber = "D-1", .Disposition = "I", .DateCheckedIn = #1/1/2024#,
+            .InspectionDate1 = #1/2/2024#, .InspectionDate2 = #1/3/2024#, .InspectionDate3 = #1/4/2024#, .InserviceDate = #1/5/2020#}, ""))
         PutTag(Badge)
         PutTag(Rifle)
         Dim Ann As EmployeeRecord = DBM.GetEmployeeByTagID(Badge)
@@ -58,59 +86,115 @@ Public Class FormTests
         frm.btnCheckOut.PerformClick()
         WaitFor(Function() frm.lvAssets.Items.Count = 1)
         Assert.Equal(("Ann Lee - 2", Badge), (frm.lblName.Text, frm.lblTagID.Text))
+        ' The badge and the rifle are read again and again; the radio laid down a second later is still read.
+        Dim Later As Date = Now.AddSeconds(1)
+        WaitFor(Function() Now > Later)
+        PutTag(Radio)
+        WaitFor(Function() frm.lvAssets.Items.Count = 2)
         frm.btnSave.PerformClick()
         Dim Asset As AssetRecord = DBM.GetAssetByTagID(Rifle)
         Assert.Equal(("O", Ann.DB_ID, "Duty", "Duty"), (Asset.Disposition, Asset.CurrentUserID, Asset.CheckedOutFor, Asset.CheckedOutLocation))
         Assert.Equal(1, CInt(DBM.DA.ExecuteScalar("Select Count(*) From ActionLog Where Action = 'Item Checked OUT' And AssetID = 'Rifle - " & Asset.AssetID & "'")))
 
+        ' "*" before her name makes Ann's saves wait for a supervisor's badge, held alone to the reader once a wrong one has been refused.
+        DBM.DA.ExecuteNonQuery("Update Employees Set FirstName = '*Ann' Where FirstName = 'Ann'")
         frm.btnCheckIn.PerformClick()
-        WaitFor(Function() frm.lvAssets.Items.Count = 1)
-        frm.btnSave.PerformClick()
+        WaitFor(Function() frm.lvAssets.Items.Count = 2)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 If frm.lblMessage.Text.StartsWith("Must be a supervisor") OrElse frm.lblMessage.Text.StartsWith("Employee not found") Then
+                                     tmr.Stop()
+                                     Array.ForEach({Badge, Rifle, Radio}, Sub(t) File.Delete(Path.Combine(Field, t)))
+                                     PutTag(Supervisor)
+                                 End If
+                             End Sub
+        tmr.Start()
+        AnsweringDialogs(Sub() frm.btnSave.PerformClick())
+        tmr.Stop()
         frm.Close()
         Asset = DBM.GetAssetByTagID(Rifle)
-        Assert.Equal(("I", 0), (Asset.Disposition, Asset.CurrentUserID))
+        Assert.Equal(("I", 0, "Sam Ray - 1 - 9"), (Asset.Disposition, Asset.CurrentUserID, Asset.AuthorizedBy))
+        Assert.Equal("I", DBM.GetAssetByTagID(Radio).Disposition)
     End Sub
 
     <Fact>
-    Public Sub TagAssociation_NewAssetAndNewEmployeeFromTagsInTheField()
+    Public Sub TagAssociation_NewAndRetaggedAssetAndEmployeeFromTagsInTheField()
+        Dim DBM As DBManager = SysMgr.DBMgr
         PutTag(Rifle)
         Dim frm As New frmTagAssociation
         frm.Show()
-        ' New Asset and New Employee open their dialogs modally; each is filled in and saved once its tag shows.
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim ea As frmEditAsset = Application.OpenForms.OfType(Of frmEditAsset).FirstOrDefault
-                               If ea IsNot Nothing AndAlso ea.lblTagID.Text = Rifle Then
-                                   t.Stop()
-                                   ea.txtSerialNumber.Text = "R-9"
-                                   ea.cboAssetType.Text = "Rifle"
-                                   ea.txtShift.Text = "3"
-                                   ea.btnSave.PerformClick()
-                               End If
-                               Dim ee As frmEditEmployee = Application.OpenForms.OfType(Of frmEditEmployee).FirstOrDefault
-                               If ee IsNot Nothing AndAlso ee.lblTagID.Text = Badge Then
-                                   t.Stop()
-                                   ee.txtFirstName.Text = "Ann"
-                                   ee.txtLastName.Text = "Lee"
-                                   ee.txtEmployeeID.Text = "77"
-                                   ee.btnSave.PerformClick()
-                               End If
-                           End Sub
-        t.Start()
-        frm.btnNewAsset.PerformClick()
+        InDialog(Of frmEditAsset)(frm.btnNewAsset, Function(ea) ea.lblTagID.Text = Rifle,
+                                  Sub(ea)
+                                      ea.txtSerialNumber.Text = "R-9"
+                                      ea.cboAssetType.Text = "Rifle"
+                                      ea.txtShift.Text = "3"
+                                      ea.btnSave.PerformClick()
+                                  End Sub)
         File.Delete(Path.Combine(Field, Rifle))
         PutTag(Badge)
-        t.Start()
         frm.tabMain.SelectedTab = frm.tpEmployees
-        frm.btnNewEmployee.PerformClick()
-        t.Stop()
-
+        InDialog(Of frmEditEmployee)(frm.btnNewEmployee, Function(ee) ee.lblTagID.Text = Badge,
+                                     Sub(ee)
+                                         ee.txtFirstName.Text = "Ann"
+                                         ee.txtLastName.Text = "Lee"
+                                         ee.txtEmployeeID.Text = "77"
+                                         ee.btnSave.PerformClick()
+                                     End Sub)
+        File.Delete(Path.Combine(Field, Badge))
         Assert.Equal({Rifle}, frm.lvAssets.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
         Assert.Equal({Badge}, frm.lvEmployees.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
-        frm.Close()
-        Dim Asset As AssetRecord = SysMgr.DBMgr.GetAssetByTagID(Rifle)
+        Dim Asset As AssetRecord = DBM.GetAssetByTagID(Rifle)
         Assert.Equal(("R-9", "Rifle", "3"), (Asset.SerialNumber, Asset.Type, Asset.Shift))
-        Dim Ann As EmployeeRecord = SysMgr.DBMgr.GetEmployeeByTagID(Badge)
+        Dim Ann As EmployeeRecord = DBM.GetEmployeeByTagID(Badge)
         Assert.Equal(("Ann", "Lee", "77"), (Ann.FirstName, Ann.LastName, Ann.EmployeeId))
+
+        ' Newer records, so the first asset and employee are not the last added; Bob holds "Rifle Range".
+        Assert.True(DBM.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = "E004010000009999", .SerialNumber = "R-2", .InspectionDate1 = #1/2/2024#,
+            .InspectionDate2 = #1/3/2024#, .InspectionDate3 = #1/4/2024#, .InserviceDate = #1/5/2020#}, ""))
+        Assert.True(DBM.InsertEmployee(New EmployeeRecord With {.FirstName = "Bob", .LastName = "Fox", .TagID = "E004010000008888"}))
+        DBM.DA.ExecuteNonQuery("Insert Into Qualifications (QualDescription) Values ('Rifle Range')")
+        DBM.DA.ExecuteNonQuery("Insert Into EmployeeQualXRef (EmployeeID, QualID, ExpirationDate, DateQualified) Select e._ID, q.QualID, '12/31/2030', '1/1/2024' From Employees e, Qualifications q Where e.FirstName = 'Bob'")
+
+        ' The rifle is re-tagged: its semi-annual inspection is done today, it is given "Rifle Range", and a free tag is read.
+        frm.tabMain.SelectedTab = frm.tpAssets
+        frm.lvAssets.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Rifle).Selected = True
+        PutTag(Rifle2)
+        InDialog(Of frmEditAsset)(frm.btnEditAsset, Function(ea) ea.lblTagID.Text = Rifle,
+                                  Sub(ea)
+                                      ea.dtpInspectionDate1.Value = #1/2/2024#
+                                      ea.btnInspectionDte3.PerformClick()
+                                      StartReaderLink(ea.llStartReader)
+                                      WaitFor(Function() ea.lblTagID.Text = Rifle2)
+                                      ea.txtSerialNumber.Text = "R-9"
+                                      ea.cboAssetType.Text = "Rifle"
+                                      ea.lvQualifications.Items(0).Checked = True
+                                      ea.btnSave.PerformClick()
+                                  End Sub)
+        File.Delete(Path.Combine(Field, Rifle2))
+        Assert.Null(DBM.GetAssetByTagID(Rifle))
+        Assert.Equal((Asset.AssetID, "R-9"), (DBM.GetAssetByTagID(Rifle2).AssetID, DBM.GetAssetByTagID(Rifle2).SerialNumber))
+        Assert.Equal(2, CInt(DBM.DA.ExecuteScalar("Select Count(*) From Assets")))
+        Assert.Equal(Asset.AssetID, CInt(DBM.DA.ExecuteScalar("Select AssetID From AssetQualXRef")))
+        Dim Logged As DataTable = DBM.DA.ExecuteQuery("Select InspectionType, InspectionDate From AssetInspectionLog Order By InspectionType").Tables(0)
+        Assert.Equal({"QUARTERLY", "SEMIANNUAL"}, Logged.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString))
+        Assert.All(Logged.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(Today, CDate(r(1)).Date))
+
+        ' Ann is re-tagged with a free tag, keeping no qualification; Bob keeps his.
+        frm.tabMain.SelectedTab = frm.tpEmployees
+        frm.lvEmployees.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Badge).Selected = True
+        PutTag(Badge2)
+        InDialog(Of frmEditEmployee)(frm.btnEditEmployee, Function(ee) ee.lblTagID.Text = Badge,
+                                     Sub(ee)
+                                         StartReaderLink(ee.llStartReader)
+                                         WaitFor(Function() ee.lblTagID.Text = Badge2)
+                                         ee.btnSave.PerformClick()
+                                     End Sub)
+        frm.Close()
+        Assert.Null(DBM.GetEmployeeByTagID(Badge))
+        Assert.Equal((Ann.DB_ID, "Ann"), (DBM.GetEmployeeByTagID(Badge2).DB_ID, DBM.GetEmployeeByTagID(Badge2).FirstName))
+        Assert.Equal(1, CInt(DBM.DA.ExecuteScalar("Select Count(*) From EmployeeQualXRef")))
+        ' A new employee with a tag that another holds is refused.
+        Assert.False(SysMgr.SaveEmployee(New EmployeeRecord With {.FirstName = "Cy", .TagID = Badge2}, ""))
+        Assert.Equal(2, CInt(DBM.DA.ExecuteScalar("Select Count(*) From Employees")))
     End Sub
 End Class

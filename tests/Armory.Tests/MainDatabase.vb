@@ -23,11 +23,11 @@ Friend Module MainDatabase
         Return "Data Source=127.0.0.1," & If(Port = 0, Server.Port, Port) & ";Initial Catalog=" & DBName & ";Persist Security Info=True;User ID=sa;Password=x"
     End Function
 
-    ''' <summary>Runs Work while each modal dialog it opens (a message box) is answered OK, as a user would.</summary>
+    ''' <summary>Runs Work while each message box it opens (a modal dialog not of Armory's own) is answered OK, as a user would.</summary>
     Friend Sub AnsweringDialogs(ByVal Work As Action)
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.GetType.Assembly IsNot GetType(SystemManager).Assembly).ToList
                                    f.DialogResult = DialogResult.OK
                                Next
                            End Sub

@@ -511,7 +511,7 @@ Public Class DBManager
         Dim SQLStr As String = ""
         Try
             SQLStr = "Select * from " + TableName
-            Me.oDS = Me.DA.ExecuteQuery(SQLStr)
+            Me.oDS = New DBManager(My.Settings.SQLConnectionString).DA.ExecuteQuery(SQLStr)
             Return Me.oDS.Tables(0).Rows
         Catch ex As Exception
             AppLogger.LogMsg(Logger.LogLevel.Error, "Error getting Table Rows:  " + getFullErrorMessage(ex))
@@ -571,9 +571,10 @@ Public Class DBManager
 
             ' determine if there are entries in the deleted table
             Dim ds As DataSet
-            ' DeletedMobily is read through this instance's DA, so it comes from whichever
-            ' database this DBManager was constructed on.
-            ds = DA.ExecuteQuery("Select * from DeletedMobily")
+            ' DeletedMobily is read from the mobile file and replayed on the main database.
+            Dim DBMCE As New DBManager("Data Source=" + My.Settings.SQLCEFileLocation + ";", True)
+            Dim DBM As New DBManager(My.Settings.SQLConnectionString)
+            ds = DBMCE.DA.ExecuteQuery("Select * from DeletedMobily")
             If ds IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
                 ' There are some deletes to in apply
                 If MsgBox("There are items that were deleted while in mobile mode.  Would you like to delete them in the main database?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
@@ -596,13 +597,13 @@ Public Class DBManager
                                 SQLStr = "Delete from AssetQualXRef Where AssetID = '" + EscapeSqlValue(dr("ItemID").ToString) + "'"
                         End Select
 
-                        If Not DA.ExecuteNonQuery(SQLStr) Then
+                        If DBM.DA.ExecuteNonQuery(SQLStr) = 0 Then
                             AppLogger.LogMsg(Logger.LogLevel.Error, "Error deleting item from mobile deletions")
                         End If
                     Next
 
                     ' Clear out the records in the deleted details table
-                    If Not DA.ExecuteNonQuery("Delete from DeletedMobily") Then
+                    If DBMCE.DA.ExecuteNonQuery("Delete from DeletedMobily") = 0 Then
                         MsgBox("Items where not deleted from the mobile flag table.")
                     End If
                 Else
@@ -1260,18 +1261,19 @@ Public Class DBManager
     ''' Qualification links are removed and logged before the employee row. The link deletion is
     ''' logged even when it removed nothing, and it is not undone if the employee delete then
     ''' matches no row. EmployeeeId must hold the employee's _ID, which is also the EmployeeID used
-    ''' in EmployeeQualXRef.
+    ''' in EmployeeQualXRef. The employee's deletion is logged under its TagID for the sync.
     ''' </summary>
     Public Function DeleteEmployeeById(ByVal EmployeeeId As String) As Boolean
         Dim SqlStr As String
         Try
+            Dim TagID As Object = DA.ExecuteScalar("Select TagID From Employees Where _ID = @p0", EmployeeeId)
             DA.ExecuteNonQuery("Delete from EmployeeQualXRef Where EmployeeID = '" + EscapeSqlValue(EmployeeeId) + "'")
 
             AddToDeletedMobilyTable("EmployeeQualXRef", EmployeeeId)
 
             SqlStr = String.Format("DELETE FROM Employees WHERE _ID = '{0}'", EscapeSqlValue(EmployeeeId))
             If DA.ExecuteNonQuery(SqlStr) = 1 Then
-                AddToDeletedMobilyTable("Employees", EmployeeeId)
+                AddToDeletedMobilyTable("Employees", TagID)
                 Return True
             End If
         Catch ex As Exception
@@ -1283,14 +1285,15 @@ Public Class DBManager
 
     ''' <summary>
     ''' AssetQualXRef rows go first and are logged even when none existed. True only when exactly
-    ''' one asset row was removed and its deletion was logged.
+    ''' one asset row was removed and its deletion was logged, under its TagID for the sync.
     ''' </summary>
     Public Function DeleteAssetByID(ByVal AssetID As Integer) As Boolean
         Try
+            Dim TagID As Object = DA.ExecuteScalar("Select TagID From Assets Where _ID = @p0", AssetID)
             DA.ExecuteNonQuery("Delete from AssetQualXRef where assetid = " & AssetID)
             AddToDeletedMobilyTable("AssetQualXRef", AssetID)
             If DA.ExecuteNonQuery("Delete from Assets Where _ID = " & AssetID) = 1 Then
-                If AddToDeletedMobilyTable("Assets", AssetID) Then
+                If AddToDeletedMobilyTable("Assets", TagID) Then
                     Return True
                 End If
             End If
@@ -1403,8 +1406,10 @@ Public Class DBManager
         Dim SQLstr As String
 
         Try
-            ' Returns False without writing anything when no asset has this _ID.
+            ' Returns False without writing anything when no asset has this _ID. A link the asset
+            ' already holds is kept as it is, so saving the asset again leaves one row.
             If AssetExists(AssetID) Then
+                If CInt(DA.ExecuteScalar("Select Count(*) From AssetQualXRef Where AssetID = @p0 And QualID = @p1", AssetID, CInt(Qual.QualID))) > 0 Then Return True
                 SQLstr = "Insert Into AssetQualXRef (AssetID, QualID) Values (" & AssetID & ", '" + EscapeSqlValue(Qual.QualID) + "')"
                 If DA.ExecuteNonQuery(SQLstr) = 1 Then
                     Return True

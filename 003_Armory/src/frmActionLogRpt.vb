@@ -57,7 +57,8 @@ Public Class frmActionLogRpt
 
             alDT.Clear()
             ' This count only feeds the confirmation text. The delete itself passes StartDate
-            ' alone, and the figure reported afterwards is what RemoveActionLog returns.
+            ' alone, and the figure reported afterwards is what RemoveActionLog returns. Both, like
+            ' the reports here, work on the main database.
             adapt.FillByDate(alDT, StartDate, EndDate)
             ' A day with no rows shows a notice and deletes nothing, with no prompt.
             If alDT.Count > 0 Then
@@ -66,7 +67,7 @@ Public Class frmActionLogRpt
                 msg_Ret = MsgBox(msgData, MsgBoxStyle.OkCancel, "Delete Action Log Rows")
                 If msg_Ret = MsgBoxResult.Ok Then
 
-                    deleted = SysMgr.DBMgr.RemoveActionLog(StartDate)
+                    deleted = New DBManager(My.Settings.SQLConnectionString).RemoveActionLog(StartDate)
                     MsgBox(deleted.ToString & " Rows Deleted.", MsgBoxStyle.OkOnly, "Delete Complete")
                 Else
                     alDT.Clear()

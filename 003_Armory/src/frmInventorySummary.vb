@@ -222,7 +222,7 @@ Public Class Totals
             For Each oAsset As Asset In Me.Assets
                 ' CheckedOutFor must equal the purpose exactly, because surrounding spaces are not
                 ' trimmed.
-                If oAsset.Disposition = "O" AndAlso oAsset.CheckedOutFor.ToUpper = "REPAIR" Then
+                If oAsset.Disposition = "O" AndAlso oAsset.CheckedOutFor.ToUpper = "OSR (OFFSITE REPAIR)" Then
                     objTotal += 1
                 End If
             Next
@@ -265,7 +265,7 @@ Public Class Totals
             Dim objTotal As Integer = 0
 
             For Each oAsset As Asset In Me.Assets
-                If oAsset.Disposition = "O" AndAlso oAsset.CheckedOutFor.ToUpper = "TRAINING" Then
+                If oAsset.Disposition = "O" AndAlso oAsset.CheckedOutFor.ToUpper = "OST (OFFSITE TRAINING)" Then
                     objTotal += 1
                 End If
             Next
@@ -279,7 +279,7 @@ Public Class Totals
             Dim objTotal As Integer = 0
 
             For Each oAsset As Asset In Me.Assets
-                If oAsset.Disposition = "O" AndAlso oAsset.CheckedOutFor.ToUpper = "MISC" Then
+                If oAsset.Disposition = "O" AndAlso oAsset.CheckedOutFor.ToUpper = "OOS (OUT OF SERVICE)" Then
                     objTotal += 1
                 End If
             Next

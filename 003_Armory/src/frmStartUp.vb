@@ -893,11 +893,12 @@ Public Class frmStartUp
                 AssetUpdate = New AssetRecord
                 For Each UpdateElement As Xml.XmlElement In RecordElement.ChildNodes
                     ' Element names are matched case-insensitively and unknown ones are skipped.
-                    ' Only the ID and the inspection dates are set; every other field keeps what
-                    ' New AssetRecord gives it when passed to UpdateAsset.
+                    ' The ID picks the stored asset, as Update Dates does, so only the inspection
+                    ' dates sent change; an unknown ID keeps New AssetRecord, which no row matches.
                     Select Case UpdateElement.Name.ToUpper
                         Case "ASSETID"
                             AssetUpdate.AssetID = CInt(UpdateElement.InnerText)
+                            AssetUpdate = If(SysMgr.DBMgr.GetAllAssets(True).Find(Function(a) a.AssetID = AssetUpdate.AssetID), AssetUpdate)
                         Case "MONTHLYINSPECTION"
                             ' CDate parses with the current culture, like the ToShortDateString
                             ' text CreateAssetFile writes. A date written under another culture

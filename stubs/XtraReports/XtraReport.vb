@@ -60,7 +60,7 @@ Namespace XtraReports.UI
             If detail IsNot Nothing Then sortFields.AddRange(detail.SortFields)
             Dim sort As String = String.Join(", ", sortFields.Where(Function(f) f.SortOrder <> XRColumnSortOrder.None).Select(
                 Function(f) "[" & f.FieldName & "]" & If(f.SortOrder = XRColumnSortOrder.Descending, " DESC", " ASC")))
-            Dim rows As DataRow() = If(table Is Nothing, New DataRow() {}, table.Select("", sort))
+            Dim rows As DataRow() = If(table Is Nothing, New DataRow() {}, If(sort = "", table.Rows.Cast(Of DataRow).ToArray, table.Select("", sort)))
 
             ' The bands in document order, each with the row it shows.
             Dim items As New List(Of KeyValuePair(Of Band, DataRow))

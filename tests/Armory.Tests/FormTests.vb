@@ -13,6 +13,7 @@ Public Class FormTests
     Private Const Rifle As String = "E004010000005566"
     Private Const Rifle2 As String = "E004010000005567"
     Private Const Radio As String = "E004010000006677"
+    Private Const Radio2 As String = "E004010000006678"
     Private Const Badge2 As String = "E004010000007789"
     Private Const Supervisor As String = "E004010000007799"
 
@@ -75,8 +76,10 @@ Public Class FormTests
         DBM.DA.ExecuteNonQuery("Insert Into Qualifications (QualDescription) Values ('Rifle Range')")
         DBM.DA.ExecuteNonQuery("Insert Into AssetQualXRef (AssetID, QualID) Select a._ID, q.QualID From Assets a, Qualifications q")
         DBM.DA.ExecuteNonQuery("Insert Into EmployeeQualXRef (EmployeeID, QualID, ExpirationDate, DateQualified) Select e._ID, q.QualID, '12/31/2030', '1/1/2024' From Employees e, Qualifications q")
-        Assert.True(DBM.InsertAssRec(New AssetRecord With {.Type = "Radio", .TagID = Radio, .SerialNumber = "D-1", .Disposition = "I", .DateCheckedIn = #1/1/2024#,
-            .InspectionDate1 = #1/2/2024#, .InspectionDate2 = #1/3/2024#, .InspectionDate3 = #1/4/2024#, .InserviceDate = #1/5/2020#}, ""))
+        For Each TagID As String In {Radio, Radio2}
+            Assert.True(DBM.InsertAssRec(New AssetRecord With {.Type = "Radio", .TagID = TagID, .SerialNumber = TagID, .Disposition = "I", .DateCheckedIn = #1/1/2024#,
+                .InspectionDate1 = #1/2/2024#, .InspectionDate2 = #1/3/2024#, .InspectionDate3 = #1/4/2024#, .InserviceDate = #1/5/2020#}, ""))
+        Next
         PutTag(Badge)
         PutTag(Rifle)
         Dim Ann As EmployeeRecord = DBM.GetEmployeeByTagID(Badge)
@@ -86,11 +89,14 @@ Public Class FormTests
         frm.btnCheckOut.PerformClick()
         WaitFor(Function() frm.lvAssets.Items.Count = 1)
         Assert.Equal(("Ann Lee - 2", Badge), (frm.lblName.Text, frm.lblTagID.Text))
-        ' The badge and the rifle are read again and again; the radio laid down a second later is still read.
-        Dim Later As Date = Now.AddSeconds(1)
-        WaitFor(Function() Now > Later)
+        ' With the badge gone, the rifle and a radio are read again and again; a radio laid down a second later is still read.
+        File.Delete(Path.Combine(Field, Badge))
         PutTag(Radio)
         WaitFor(Function() frm.lvAssets.Items.Count = 2)
+        Dim Later As Date = Now.AddSeconds(1)
+        WaitFor(Function() Now > Later)
+        PutTag(Radio2)
+        WaitFor(Function() frm.lvAssets.Items.Count = 3)
         frm.btnSave.PerformClick()
         Dim Asset As AssetRecord = DBM.GetAssetByTagID(Rifle)
         Assert.Equal(("O", Ann.DB_ID, "Duty", "Duty"), (Asset.Disposition, Asset.CurrentUserID, Asset.CheckedOutFor, Asset.CheckedOutLocation))
@@ -98,13 +104,14 @@ Public Class FormTests
 
         ' "*" before her name makes Ann's saves wait for a supervisor's badge, held alone to the reader once a wrong one has been refused.
         DBM.DA.ExecuteNonQuery("Update Employees Set FirstName = '*Ann' Where FirstName = 'Ann'")
+        PutTag(Badge)
         frm.btnCheckIn.PerformClick()
-        WaitFor(Function() frm.lvAssets.Items.Count = 2)
+        WaitFor(Function() frm.lvAssets.Items.Count = 3)
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  If frm.lblMessage.Text.StartsWith("Must be a supervisor") OrElse frm.lblMessage.Text.StartsWith("Employee not found") Then
                                      tmr.Stop()
-                                     Array.ForEach({Badge, Rifle, Radio}, Sub(t) File.Delete(Path.Combine(Field, t)))
+                                     Array.ForEach({Badge, Rifle, Radio, Radio2}, Sub(t) File.Delete(Path.Combine(Field, t)))
                                      PutTag(Supervisor)
                                  End If
                              End Sub
@@ -114,7 +121,7 @@ Public Class FormTests
         frm.Close()
         Asset = DBM.GetAssetByTagID(Rifle)
         Assert.Equal(("I", 0, "Sam Ray - 1 - 9"), (Asset.Disposition, Asset.CurrentUserID, Asset.AuthorizedBy))
-        Assert.Equal("I", DBM.GetAssetByTagID(Radio).Disposition)
+        Assert.Equal("I", DBM.GetAssetByTagID(Radio2).Disposition)
     End Sub
 
     <Fact>

@@ -49,6 +49,8 @@ Public Class HandheldTests
 
     <Fact>
     Public Sub Pull_AppliesAssetUpdatesAndImportsInventories_ThenClearsTheDevice()
+        ' The rifle is out of service and held by employee 7; only the date sent may change.
+        SysMgr.DBMgr.DA.ExecuteNonQuery("Update Assets Set OutOfService = 1, CurrentUserID = 7")
         Dim Asset As AssetRecord = SysMgr.DBMgr.GetAssetByTagID("E004010000005566")
         Run("SynchHandheld_New")
         File.WriteAllText(DeviceFile("AssetUpdates.XML"), "<Updates><Update><AssetID>" & Asset.AssetID & "</AssetID><MonthlyInspection>" &
@@ -57,7 +59,8 @@ Public Class HandheldTests
         ' LoadAssetUpdates reports its count in a message box.
         AnsweringDialogs(Sub() Run("UpdateFromHandheld"))
 
-        Assert.Equal(#6/7/2024#, SysMgr.DBMgr.GetAssetByTagID("E004010000005566").InspectionDate1)
+        Dim Updated As AssetRecord = SysMgr.DBMgr.GetAssetByTagID("E004010000005566")
+        Assert.Equal((#6/7/2024#, #1/3/2024#, True, 7), (Updated.InspectionDate1, Updated.InspectionDate2, Updated.OOS, Updated.CurrentUserID))
         Dim Master As DataTable = SysMgr.DBMgr.DA.ExecuteQuery("Select InventoryID, InventoriedBy From InventoryMaster").Tables(0)
         Assert.Equal("1234", Master.Rows.Cast(Of DataRow).Single()("InventoriedBy"))
         Assert.Equal(1, CInt(SysMgr.DBMgr.DA.ExecuteScalar("Select Count(*) From InventoryDetail Where TagID = 'E004010000005566' And InventoryID = '" & Master.Rows(0)("InventoryID") & "'")))

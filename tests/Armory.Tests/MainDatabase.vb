@@ -23,12 +23,14 @@ Friend Module MainDatabase
         Return "Data Source=127.0.0.1," & If(Port = 0, Server.Port, Port) & ";Initial Catalog=" & DBName & ";Persist Security Info=True;User ID=sa;Password=x"
     End Function
 
-    ''' <summary>Runs Work while each message box it opens (a modal dialog not of Armory's own) is answered OK, as a user would.</summary>
-    Friend Sub AnsweringDialogs(ByVal Work As Action)
+    ''' <summary>Runs Work while each message box it opens (a modal dialog not of Armory's own) is answered OK or Answer, as a user would; returns how many there were.</summary>
+    Friend Function AnsweringDialogs(ByVal Work As Action, Optional ByVal Answer As DialogResult = DialogResult.OK) As Integer
+        Dim Answered As New HashSet(Of Form)
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.GetType.Assembly IsNot GetType(SystemManager).Assembly).ToList
-                                   f.DialogResult = DialogResult.OK
+                                   f.DialogResult = Answer
+                                   Answered.Add(f)
                                Next
                            End Sub
         t.Start()
@@ -37,5 +39,6 @@ Friend Module MainDatabase
         Finally
             t.Stop()
         End Try
-    End Sub
+        Return Answered.Count
+    End Function
 End Module

@@ -13,7 +13,7 @@ Public Class ReportTests
         "Insert Into Assets (AssetType, TagID, SerialNumber, Disposition, Shift, CurrentUser, CheckedOutFor, CheckedOutLocation, DateOut, OutOfService) Values ('RIFLE', 'E001', 'SN-1', 'O', '12', 'John Doe', 'DUTY', 'Gate 1', '2024-03-05 10:00:00', 0);" &
         "Insert Into Assets (AssetType, TagID, SerialNumber, Disposition, Shift, OutOfService) Values ('RADIO', 'E002', 'SN-2', 'I', '3', 0);" &
         "Insert Into Assets (AssetType, TagID, SerialNumber, Disposition, Shift, OutOfService) Values ('RIFLE', 'E003', 'SN-3', 'I', '14', 1);" &
-        "Insert Into Assets (AssetType, TagID, SerialNumber, Disposition, Shift, CurrentUser, CheckedOutFor, CheckedOutLocation, DateOut, OutOfService) Values ('RADIO', 'E004', 'SN-4', 'O', '7', 'Jane Roe', 'TRAINING', 'Range', '2024-03-06 11:00:00', 0);" &
+        "Insert Into Assets (AssetType, TagID, SerialNumber, Disposition, Shift, CurrentUser, CheckedOutFor, CheckedOutLocation, DateOut, OutOfService) Values ('RADIO', 'E004', 'SN-4', 'O', '7', 'Jane Roe', 'OST (Offsite Training)', 'Range', '2024-03-06 11:00:00', 0);" &
         "Insert Into Users (UserID, FirstName, LastName) Values ('admin', 'Ad', 'Min');" &
         "Insert Into Employees (LastName, FirstName, TagID, EmployeeID, Shift) Values ('Doe', 'John', 'E006', '77', 'A');" &
         "Insert Into AssetInspectionLog (TagID, SerialNumber, InspectionType, InspectionDate, InspectedByID) Values ('E001', 'SN-1', 'MONTHLY', '2024-02-01', 1);" &
@@ -54,9 +54,8 @@ Public Class ReportTests
         All.AssetsAdapter1.Connection.ConnectionString = Global.Armory.My.Settings.SQLConnectionString
         Dim Text As String = All.CreateDocumentText()
         Assert.Contains("All Assets", Text)
-        For Each SN As String In {"SN-1", "SN-2", "SN-3", "SN-4"}
-            Assert.Contains(SN, Text)
-        Next
+        ' In the adapter's order, by type and serial number.
+        Assert.Matches("SN-2[\s\S]*SN-4[\s\S]*SN-1[\s\S]*SN-3", Text)
 
         Dim CheckedIn As New rptCheckedInAssets
         CheckedIn.AssetsAdapter1.Connection.ConnectionString = Global.Armory.My.Settings.SQLConnectionString
@@ -118,7 +117,13 @@ Public Class ReportTests
         Dim adapt As New ActionLogAdapter
         adapt.FillByDate(alDT, #3/14/2024#, #3/15/2024#)
         Assert.Equal(1, alDT.Count)
-        Assert.Equal(1, New DBManager(Global.Armory.My.Settings.SQLConnectionString).RemoveActionLog(#3/14/2024#))
+        ' Delete by date works on the main database that the screen counts and reports, though the program works on another.
+        Global.Armory.Globals.SysMgr = New SystemManager With {.DBMgr = New DBManager(NewDB())}
+        Using frm As New frmActionLogRpt
+            frm.Show()
+            frm.dtpActionLog.Value = #3/14/2024 8:00:00 AM#
+            AnsweringDialogs(Sub() frm.btnDeleteRows.PerformClick())
+        End Using
         Assert.Equal(0, adapt.FillByDate(alDT, #3/14/2024#, #3/15/2024#))
         Assert.Equal(1, adapt.FillByDate(alDT, #3/15/2024#, #3/16/2024#))
     End Sub
@@ -157,7 +162,7 @@ Public Class ReportTests
         Using ByType As New frmAssetReport
             ByType.Show()
             Dim Html As String = File.ReadAllText(Path.GetTempPath & "AssetReport.html")
-            Assert.Contains("<b>SN-4</b></td><td>TRAINING</td><td>Jane Roe", Html)
+            Assert.Contains("<b>SN-4</b></td><td>OST (Offsite Training)</td><td>Jane Roe", Html)
             Assert.DoesNotContain("SN-1", Html)
         End Using
 

@@ -121,6 +121,8 @@ Public Class SqlServerTests
         Assert.True(Main.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = "E004010000009911", .SerialNumber = "AR-9", .DateCheckedIn = #3/5/2024#,
             .InspectionDate1 = #2/1/2024#, .InspectionDate2 = #2/2/2024#, .InspectionDate3 = #2/3/2024#, .InserviceDate = #1/15/2020#}, Reason))
         Assert.True(Main.InsertLocation("Vault"))
+        Main.DA.ExecuteNonQuery("Insert Into Qualifications (QualDescription) Values ('Rifle Range')")
+        Main.DA.ExecuteNonQuery("Insert Into AssetQualXRef (AssetID, QualID) Select a._ID, q.QualID From Assets a, Qualifications q")
 
         Assert.True(Main.CreateSQLCEDatabase(True, True))
         Dim Mobile As New DBManager("Data Source=" & Global.Armory.My.Settings.SQLCEFileLocation & ";", True)
@@ -143,6 +145,18 @@ Public Class SqlServerTests
         Assert.Equal({"Range", "Vault"}, Main.GetAllLocations.OrderBy(Function(x) x).ToArray)
         Assert.Equal("O", Main.GetAssetByTagID("E004010000009911").Disposition)
         Assert.False(Mobile.MobileRecordsToTransfer)
+
+        ' Work Disconnected pressed again while disconnected copies the main database afresh.
+        Assert.True(Mobile.CreateSQLCEDatabase(True, True))
+        Assert.Equal("O", Mobile.GetAssetByTagID("E004010000009911").Disposition)
+        ' Saving the asset's qualification again keeps one link.
+        Assert.True(Mobile.SaveAssetQualifications(Asset.AssetID, New List(Of AssetQualification) From {New AssetQualification(Asset.AssetID, 1)}))
+        Assert.Equal(1, CInt(Mobile.DA.ExecuteScalar("Select Count(*) From AssetQualXRef")))
+        ' The asset deleted here is deleted in the main database by the next sync, answered Yes, with no other message.
+        Assert.True(Mobile.DeleteAssetByID(Asset.AssetID))
+        Assert.Equal(2, AnsweringDialogs(Sub() Synced = Mobile.SyncMobileToMainDB, DialogResult.Yes))
+        Assert.Null(Main.GetAssetByTagID("E004010000009911"))
+        Assert.Equal(0, CInt(Mobile.DA.ExecuteScalar("Select Count(*) From DeletedMobily")))
     End Sub
 
 End Class

@@ -152,9 +152,9 @@ Public Class SqlServerTests
         ' Saving the asset's qualification again keeps one link.
         Assert.True(Mobile.SaveAssetQualifications(Asset.AssetID, New List(Of AssetQualification) From {New AssetQualification(Asset.AssetID, 1)}))
         Assert.Equal(1, CInt(Mobile.DA.ExecuteScalar("Select Count(*) From AssetQualXRef")))
-        ' The asset deleted here is deleted in the main database by the next sync, answered Yes, with no other message.
+        ' The asset deleted here is deleted in the main database by the sync offered at the next connected start, answered Yes, with no other message.
         Assert.True(Mobile.DeleteAssetByID(Asset.AssetID))
-        Assert.Equal(2, AnsweringDialogs(Sub() Synced = Mobile.SyncMobileToMainDB, DialogResult.Yes))
+        Assert.Equal(2, AnsweringDialogs(Sub() Synced = Main.SyncMobileToMainDB, DialogResult.Yes))
         Assert.Null(Main.GetAssetByTagID("E004010000009911"))
         Assert.Equal(0, CInt(Mobile.DA.ExecuteScalar("Select Count(*) From DeletedMobily")))
     End Sub

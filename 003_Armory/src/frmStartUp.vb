@@ -122,6 +122,8 @@ Public Class frmStartUp
     Private Sub frmStartUp_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim UserVerified As Boolean = False
         Try
+            ' Cleared first, so running again (Work Disconnected) lists each table once.
+            DBTables.Clear()
             DBTables.Add("AssetQualXRef")
             DBTables.Add("Assets")
             DBTables.Add("AssetTypes")

@@ -106,16 +106,32 @@ Public Class SqlServerTests
         File.Delete(Target)
     End Sub
 
+    ''' <summary>Runs Work while the sign-in screen it opens is answered as Admin and its message boxes OK.</summary>
+    Private Shared Sub SigningIn(ByVal Work As Action)
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each Login As frmLogin In Application.OpenForms.OfType(Of frmLogin).ToList
+                                   Login.txtUserID.Text = "Admin"
+                                   Login.txtPassWord.Text = "12345678"
+                                   Login.btnLogin.PerformClick()
+                               Next
+                           End Sub
+        t.Start()
+        AnsweringDialogs(Work)
+        t.Stop()
+    End Sub
+
     ''' <summary>
-    ''' Work disconnected: the mobile file is made and filled from the main database, changes made on it
-    ''' are pending, and Sync Remote Data (SyncMobileToMainDB) sends them back to the main database.
+    ''' Work disconnected: the start screen's button, pressed once and again, makes the mobile file and
+    ''' fills it from the main database; changes made on it are pending, and Sync Remote Data
+    ''' (SyncMobileToMainDB) sends them back to the main database.
     ''' </summary>
     <Fact>
     Public Sub WorkDisconnected_CopiesTheMainDatabase_AndSyncSendsMobileChangesBack()
         Global.Armory.My.Settings.SQLConnectionString = NewDB()
         Global.Armory.My.Settings.SQLCEFileLocation = Path.Combine(Path.GetTempPath(), "ArmorySync" & Guid.NewGuid.ToString("N") & ".sdf")
-        DBTables.Clear()
-        DBTables.AddRange({"AssetQualXRef", "Assets", "AssetTypes", "EmployeeQualXRef", "Employees", "InventoryDetail", "InventoryMaster", "Locations", "Qualifications", "TagAssociation", "Users", "ActionLog"})
+        Global.Armory.My.Settings.ReaderType = "L400"
+        Global.Armory.My.Settings.SettingsUpgraded = True
         Dim Main As New DBManager(Global.Armory.My.Settings.SQLConnectionString)
         Dim Reason As String = ""
         Assert.True(Main.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = "E004010000009911", .SerialNumber = "AR-9", .DateCheckedIn = #3/5/2024#,
@@ -124,8 +140,19 @@ Public Class SqlServerTests
         Main.DA.ExecuteNonQuery("Insert Into Qualifications (QualDescription) Values ('Rifle Range')")
         Main.DA.ExecuteNonQuery("Insert Into AssetQualXRef (AssetID, QualID) Select a._ID, q.QualID From Assets a, Qualifications q")
 
-        Assert.True(Main.CreateSQLCEDatabase(True, True))
+        Dim StartUp As New frmStartUp
+        Try
+            SigningIn(Sub() StartUp.Show())
+            Assert.Equal("CONNECTED", StartUp.lblConnectionStatus.Text)
+            SigningIn(Sub() StartUp.btnWorkDisconnected.PerformClick())
+            SigningIn(Sub() StartUp.btnWorkDisconnected.PerformClick())
+            Assert.Equal("WORKING DISCONNECTED", StartUp.lblConnectionStatus.Text)
+        Finally
+            StartUp.Close()
+            Global.Armory.WORKING_DISCONNECTED = False
+        End Try
         Dim Mobile As New DBManager("Data Source=" & Global.Armory.My.Settings.SQLCEFileLocation & ";", True)
+        Assert.Equal(1, CInt(Mobile.DA.ExecuteScalar("Select Count(*) From Assets")))
         Dim Asset As AssetRecord = Mobile.GetAssetByTagID("E004010000009911")
         Assert.Equal("AR-9", Asset.SerialNumber)
         Assert.Equal({"Vault"}, Mobile.GetAllLocations)
@@ -146,9 +173,6 @@ Public Class SqlServerTests
         Assert.Equal("O", Main.GetAssetByTagID("E004010000009911").Disposition)
         Assert.False(Mobile.MobileRecordsToTransfer)
 
-        ' Work Disconnected pressed again while disconnected copies the main database afresh.
-        Assert.True(Mobile.CreateSQLCEDatabase(True, True))
-        Assert.Equal("O", Mobile.GetAssetByTagID("E004010000009911").Disposition)
         ' Saving the asset's qualification again keeps one link.
         Assert.True(Mobile.SaveAssetQualifications(Asset.AssetID, New List(Of AssetQualification) From {New AssetQualification(Asset.AssetID, 1)}))
         Assert.Equal(1, CInt(Mobile.DA.ExecuteScalar("Select Count(*) From AssetQualXRef")))

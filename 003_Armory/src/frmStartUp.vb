@@ -890,6 +890,7 @@ Public Class frmStartUp
             ' Catch and returns False.
             UpdatesElement = CType(doc.ChildNodes(0), Xml.XmlElement)
             'Element 0 is going to be the Updaates element
+            Dim StoredAssets As List(Of AssetRecord) = SysMgr.DBMgr.GetAllAssets(True)
             For Each RecordElement In UpdatesElement.ChildNodes
                 'each version is a new update record
                 AssetUpdate = New AssetRecord
@@ -900,7 +901,7 @@ Public Class frmStartUp
                     Select Case UpdateElement.Name.ToUpper
                         Case "ASSETID"
                             AssetUpdate.AssetID = CInt(UpdateElement.InnerText)
-                            AssetUpdate = If(SysMgr.DBMgr.GetAllAssets(True).Find(Function(a) a.AssetID = AssetUpdate.AssetID), AssetUpdate)
+                            AssetUpdate = If(StoredAssets.Find(Function(a) a.AssetID = AssetUpdate.AssetID), AssetUpdate)
                         Case "MONTHLYINSPECTION"
                             ' CDate parses with the current culture, like the ToShortDateString
                             ' text CreateAssetFile writes. A date written under another culture

@@ -44,23 +44,6 @@ Public Class FormTests
         Assert.True(Done())
     End Sub
 
-    ''' <summary>Clicks Open, and once Ready holds for the dialog of type T that it opens, Act works it, as a user would; message boxes are answered OK.</summary>
-    Private Shared Sub InDialog(Of T As Form)(ByVal Open As Button, ByVal Ready As Func(Of T, Boolean), ByVal Act As Action(Of T))
-        Dim Acted As Boolean = False
-        Dim tmr As New Timer With {.Interval = 100}
-        AddHandler tmr.Tick, Sub()
-                                 Dim d As T = Application.OpenForms.OfType(Of T).FirstOrDefault
-                                 If d IsNot Nothing AndAlso Not Acted AndAlso Ready(d) Then
-                                     Acted = True
-                                     Act(d)
-                                     d.Close()
-                                 End If
-                             End Sub
-        tmr.Start()
-        AnsweringDialogs(Sub() Open.PerformClick())
-        tmr.Stop()
-    End Sub
-
     Private Shared Sub StartReaderLink(ByVal Link As LinkLabel)
         GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Link, {New LinkLabelLinkClickedEventArgs(Link.Links(0))})
     End Sub
@@ -130,7 +113,7 @@ Public Class FormTests
         PutTag(Rifle)
         Dim frm As New frmTagAssociation
         frm.Show()
-        InDialog(Of frmEditAsset)(frm.btnNewAsset, Function(ea) ea.lblTagID.Text = Rifle,
+        InDialog(Of frmEditAsset)(AddressOf frm.btnNewAsset.PerformClick, Function(ea) ea.lblTagID.Text = Rifle,
                                   Sub(ea)
                                       ea.txtSerialNumber.Text = "R-9"
                                       ea.cboAssetType.Text = "Rifle"
@@ -140,7 +123,7 @@ Public Class FormTests
         File.Delete(Path.Combine(Field, Rifle))
         PutTag(Badge)
         frm.tabMain.SelectedTab = frm.tpEmployees
-        InDialog(Of frmEditEmployee)(frm.btnNewEmployee, Function(ee) ee.lblTagID.Text = Badge,
+        InDialog(Of frmEditEmployee)(AddressOf frm.btnNewEmployee.PerformClick, Function(ee) ee.lblTagID.Text = Badge,
                                      Sub(ee)
                                          ee.txtFirstName.Text = "Ann"
                                          ee.txtLastName.Text = "Lee"
@@ -166,7 +149,7 @@ Public Class FormTests
         frm.tabMain.SelectedTab = frm.tpAssets
         frm.lvAssets.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Rifle).Selected = True
         PutTag(Rifle2)
-        InDialog(Of frmEditAsset)(frm.btnEditAsset, Function(ea) ea.lblTagID.Text = Rifle,
+        InDialog(Of frmEditAsset)(AddressOf frm.btnEditAsset.PerformClick, Function(ea) ea.lblTagID.Text = Rifle,
                                   Sub(ea)
                                       ea.dtpInspectionDate1.Value = #1/2/2024#
                                       ea.btnInspectionDte3.PerformClick()
@@ -190,7 +173,7 @@ Public Class FormTests
         frm.tabMain.SelectedTab = frm.tpEmployees
         frm.lvEmployees.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Badge).Selected = True
         PutTag(Badge2)
-        InDialog(Of frmEditEmployee)(frm.btnEditEmployee, Function(ee) ee.lblTagID.Text = Badge,
+        InDialog(Of frmEditEmployee)(AddressOf frm.btnEditEmployee.PerformClick, Function(ee) ee.lblTagID.Text = Badge,
                                      Sub(ee)
                                          StartReaderLink(ee.llStartReader)
                                          WaitFor(Function() ee.lblTagID.Text = Badge2)

@@ -41,4 +41,21 @@ Friend Module MainDatabase
         End Try
         Return Answered.Count
     End Function
+
+    ''' <summary>Runs Open, and once Ready holds for the dialog of type T that it opens, Act works it, as a user would; message boxes are answered OK.</summary>
+    Friend Sub InDialog(Of T As Form)(ByVal Open As Action, ByVal Ready As Func(Of T, Boolean), ByVal Act As Action(Of T))
+        Dim Acted As Boolean = False
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim d As T = Application.OpenForms.OfType(Of T).FirstOrDefault
+                                 If d IsNot Nothing AndAlso Not Acted AndAlso Ready(d) Then
+                                     Acted = True
+                                     Act(d)
+                                     d.Close()
+                                 End If
+                             End Sub
+        tmr.Start()
+        AnsweringDialogs(Open)
+        tmr.Stop()
+    End Sub
 End Module

@@ -108,17 +108,12 @@ Public Class SqlServerTests
 
     ''' <summary>Runs Work while the sign-in screen it opens is answered as Admin and its message boxes OK.</summary>
     Private Shared Sub SigningIn(ByVal Work As Action)
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each Login As frmLogin In Application.OpenForms.OfType(Of frmLogin).ToList
-                                   Login.txtUserID.Text = "Admin"
-                                   Login.txtPassWord.Text = "12345678"
-                                   Login.btnLogin.PerformClick()
-                               Next
-                           End Sub
-        t.Start()
-        AnsweringDialogs(Work)
-        t.Stop()
+        InDialog(Of frmLogin)(Work, Function(Login) True,
+                              Sub(Login)
+                                  Login.txtUserID.Text = "Admin"
+                                  Login.txtPassWord.Text = "12345678"
+                                  Login.btnLogin.PerformClick()
+                              End Sub)
     End Sub
 
     ''' <summary>

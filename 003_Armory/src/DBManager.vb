@@ -1052,8 +1052,8 @@ Public Class DBManager
 
     ''' <summary>
     ''' Builds a SET clause holding only the fields that carry a value. Strings are written when
-    ''' non-empty, and dates only when later than BadDate, so an unset date leaves the stored value
-    ''' alone. CurrentUserID and OutOfService are always written, even when CurrentUserID is 0.
+    ''' non-empty, users when they have a name, and dates only when later than BadDate, so an unset
+    ''' value leaves the stored one alone. CurrentUserID and OutOfService are always written, even when CurrentUserID is 0.
     ''' </summary>
     Public Function UpdateAsset(ByVal AssRec As AssetRecord) As Boolean
         ' The string is converted with the current culture; 01/01/1950 reads as 1 January in both
@@ -1073,7 +1073,7 @@ Public Class DBManager
             If AssRec.TagID IsNot Nothing AndAlso AssRec.TagID <> "" Then sqlstring = sqlstring + "TagID = '{1}', "
             If AssRec.SerialNumber IsNot Nothing AndAlso AssRec.SerialNumber <> "" Then sqlstring = sqlstring + "SerialNumber = '{2}', "
             If AssRec.Disposition IsNot Nothing AndAlso AssRec.Disposition <> "" Then sqlstring = sqlstring + "Disposition = '{3}', "
-            If AssRec.LastUser IsNot Nothing AndAlso AssRec.LastUser.FullName <> "" Then sqlstring = sqlstring + "LastUser = '{4}', "
+            If AssRec.LastUser IsNot Nothing AndAlso (AssRec.LastUser.FirstName & AssRec.LastUser.LastName) <> "" Then sqlstring = sqlstring + "LastUser = '{4}', "
 
             If IsDate(AssRec.DateCheckedIn) Then
                 If AssRec.DateCheckedIn > BadDate Then sqlstring = sqlstring + "DateIn = '{5}', "
@@ -1083,7 +1083,7 @@ Public Class DBManager
                 If AssRec.DateCHeckedOut > BadDate Then sqlstring = sqlstring + "DateOut = '{6}', "
             End If
 
-            If AssRec.CurrentUser IsNot Nothing AndAlso AssRec.CurrentUser.FullName <> "" Then sqlstring = sqlstring + "CurrentUser = '{7}', "
+            If AssRec.CurrentUser IsNot Nothing AndAlso (AssRec.CurrentUser.FirstName & AssRec.CurrentUser.LastName) <> "" Then sqlstring = sqlstring + "CurrentUser = '{7}', "
 
             If IsDate(AssRec.InspectionDate1) Then
                 If AssRec.InspectionDate1 > BadDate Then sqlstring = sqlstring + "InspectionDate1 = '{8}', "

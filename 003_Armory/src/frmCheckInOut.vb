@@ -205,6 +205,9 @@ Public Class frmCheckInOut
         ' this exact text.
         Dim strTagID As String = TagID.ToString("X16")
         Try
+            ' Scanning is paused while a tag is processed, and a read that arrives then (queued, or
+            ' inside a message box the handling opened) is dropped.
+            If Me.RFIDReaderState <> ReaderState.AutoScan Then Return
 
             ' Repeat reads of the tag just handled are dropped, so one tag held at the antenna is
             ' processed once. Only the immediately previous tag is compared. Cancel and Save reset

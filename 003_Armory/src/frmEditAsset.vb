@@ -528,7 +528,6 @@ Public Class frmEditAsset
                     TagData = UTF8.GetString(UserMem)
                 End If
                 AssRec = New AssetRecord(TagData, TagIDStr)
-                CurrentAsset = Asset
 
                     If Asset IsNot Nothing Then
                     txtSerialNumber.Text = Asset.SerialNumber
@@ -541,7 +540,7 @@ Public Class frmEditAsset
                     ' Determine if Inservice date should be allowed to be changed by a user
                     '     We are counting on the sql command to see if the Inservice_date is
                     '     it's default
-                    If CurrentAsset.InserviceDate < #1/2/1900# Then
+                    If Asset.InserviceDate < #1/2/1900# Then
                         '
                         ' Change the value Enable to True
                         dtpInserviceDate.Enabled = True

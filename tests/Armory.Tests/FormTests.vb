@@ -35,6 +35,16 @@ Public Class FormTests
         File.WriteAllBytes(Path.Combine(Field, TagID), New Byte(127) {})
     End Sub
 
+    ''' <summary>One poll of the L400 reader reporting these tags, handed to SystemManager from the reader's thread.</summary>
+    Private Shared Sub Poll(ByVal ParamArray TagIDs() As String)
+        Dim Reports As New List(Of RenleTro.RFID.TagSys.L400.L400TagReport)
+        For Each TagID As String In TagIDs
+            Reports.Add(New RenleTro.RFID.TagSys.L400.L400TagReport)
+            Reports.Last.SetTagData(BitConverter.GetBytes(Convert.ToUInt64(TagID, 16)).Reverse.ToArray)
+        Next
+        Threading.Tasks.Task.Run(Sub() SysMgr.mL400Ctrl_RFIDTagsRead(SysMgr.L400Ctrl, Reports))
+    End Sub
+
     Private Shared Sub WaitFor(ByVal Done As Func(Of Boolean))
         Dim Until As Date = Now.AddSeconds(20)
         While Not Done() AndAlso Now < Until
@@ -85,7 +95,7 @@ Public Class FormTests
         Assert.Equal(("O", Ann.DB_ID, "Duty", "Duty"), (Asset.Disposition, Asset.CurrentUserID, Asset.CheckedOutFor, Asset.CheckedOutLocation))
         Assert.Equal(1, CInt(DBM.DA.ExecuteScalar("Select Count(*) From ActionLog Where Action = 'Item Checked OUT' And AssetID = 'Rifle - " & Asset.AssetID & "'")))
 
-        ' "*" before her name makes Ann's saves wait for a supervisor's badge, held alone to the reader once a wrong one has been refused.
+        ' "*" before her name makes Ann's saves wait for a supervisor's badge, read in one poll with a radio once a wrong one has been refused.
         DBM.DA.ExecuteNonQuery("Update Employees Set FirstName = '*Ann' Where FirstName = 'Ann'")
         PutTag(Badge)
         frm.btnCheckIn.PerformClick()
@@ -94,17 +104,22 @@ Public Class FormTests
         AddHandler tmr.Tick, Sub()
                                  If frm.lblMessage.Text.StartsWith("Must be a supervisor") OrElse frm.lblMessage.Text.StartsWith("Employee not found") Then
                                      tmr.Stop()
-                                     Array.ForEach({Badge, Rifle, Radio, Radio2}, Sub(t) File.Delete(Path.Combine(Field, t)))
-                                     PutTag(Supervisor)
+                                     Array.ForEach({Badge, Rifle, Radio}, Sub(t) File.Delete(Path.Combine(Field, t)))
+                                     Poll(Supervisor, Radio2)
                                  End If
                              End Sub
         tmr.Start()
-        AnsweringDialogs(Sub() frm.btnSave.PerformClick())
+        ' Reads that come while the supervisor's box is open are not handled inside it, nor after Save.
+        Assert.Equal(1, AnsweringDialogs(Sub() frm.btnSave.PerformClick()))
         tmr.Stop()
+        Later = Now.AddSeconds(1)
+        WaitFor(Function() Now > Later)
+        Assert.Equal(0, frm.lvAssets.Items.Count)
         frm.Close()
         Asset = DBM.GetAssetByTagID(Rifle)
         Assert.Equal(("I", 0, "Sam Ray - 1 - 9"), (Asset.Disposition, Asset.CurrentUserID, Asset.AuthorizedBy))
-        Assert.Equal("I", DBM.GetAssetByTagID(Radio2).Disposition)
+        Assert.Equal(("I", "Sam Ray - 1 - 9"), (DBM.GetAssetByTagID(Radio2).Disposition, DBM.GetAssetByTagID(Radio2).AuthorizedBy))
+        Assert.Equal(1, CInt(DBM.DA.ExecuteScalar("Select Count(*) From ActionLog Where Action Like '%Verifies%'")))
     End Sub
 
     <Fact>
@@ -139,7 +154,7 @@ Public Class FormTests
         Assert.Equal(("Ann", "Lee", "77"), (Ann.FirstName, Ann.LastName, Ann.EmployeeId))
 
         ' Newer records, so the first asset and employee are not the last added; Bob holds "Rifle Range".
-        Assert.True(DBM.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = "E004010000009999", .SerialNumber = "R-2", .InspectionDate1 = #1/2/2024#,
+        Assert.True(DBM.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = "E004010000009999", .SerialNumber = "R-2", .DateCheckedIn = #1/1/2024#, .InspectionDate1 = #1/2/2024#,
             .InspectionDate2 = #1/3/2024#, .InspectionDate3 = #1/4/2024#, .InserviceDate = #1/5/2020#}, ""))
         Assert.True(DBM.InsertEmployee(New EmployeeRecord With {.FirstName = "Bob", .LastName = "Fox", .TagID = "E004010000008888"}))
         DBM.DA.ExecuteNonQuery("Insert Into Qualifications (QualDescription) Values ('Rifle Range')")
@@ -161,6 +176,18 @@ Public Class FormTests
                                       ea.btnSave.PerformClick()
                                   End Sub)
         File.Delete(Path.Combine(Field, Rifle2))
+        ' Re-tagged to the tag that R-2 holds, the rifle is refused and R-2 is left as it was.
+        Dim R2 As AssetRecord = DBM.GetAssetByTagID("E004010000009999")
+        frm.lvAssets.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Rifle2).Selected = True
+        PutTag("E004010000009999")
+        InDialog(Of frmEditAsset)(AddressOf frm.btnEditAsset.PerformClick, Function(ea) ea.lblTagID.Text = Rifle2,
+                                  Sub(ea)
+                                      StartReaderLink(ea.llStartReader)
+                                      WaitFor(Function() ea.lblTagID.Text = "E004010000009999")
+                                      ea.btnSave.PerformClick()
+                                  End Sub)
+        File.Delete(Path.Combine(Field, "E004010000009999"))
+        Assert.Equal((R2.AssetID, R2.Shift), (DBM.GetAssetByTagID("E004010000009999").AssetID, DBM.GetAssetByTagID("E004010000009999").Shift))
         Assert.Null(DBM.GetAssetByTagID(Rifle))
         Assert.Equal((Asset.AssetID, "R-9"), (DBM.GetAssetByTagID(Rifle2).AssetID, DBM.GetAssetByTagID(Rifle2).SerialNumber))
         Assert.Equal(2, CInt(DBM.DA.ExecuteScalar("Select Count(*) From Assets")))

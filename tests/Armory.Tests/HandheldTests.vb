@@ -49,8 +49,8 @@ Public Class HandheldTests
 
     <Fact>
     Public Sub Pull_AppliesAssetUpdatesAndImportsInventories_ThenClearsTheDevice()
-        ' The rifle is out of service and held by employee 7; only the date sent may change.
-        SysMgr.DBMgr.DA.ExecuteNonQuery("Update Assets Set OutOfService = 1, CurrentUserID = 7")
+        ' The rifle is out of service, held by employee 7 and last by Bob, with no current user's name; only the date sent may change.
+        SysMgr.DBMgr.DA.ExecuteNonQuery("Update Assets Set OutOfService = 1, CurrentUserID = 7, CurrentUser = '', LastUser = 'Bob Brown - Day'")
         Dim Asset As AssetRecord = SysMgr.DBMgr.GetAssetByTagID("E004010000005566")
         Run("SynchHandheld_New")
         File.WriteAllText(DeviceFile("AssetUpdates.XML"), "<Updates><Update><AssetID>" & Asset.AssetID & "</AssetID><MonthlyInspection>" &
@@ -61,6 +61,8 @@ Public Class HandheldTests
 
         Dim Updated As AssetRecord = SysMgr.DBMgr.GetAssetByTagID("E004010000005566")
         Assert.Equal((#6/7/2024#, #1/3/2024#, True, 7), (Updated.InspectionDate1, Updated.InspectionDate2, Updated.OOS, Updated.CurrentUserID))
+        Dim Users As DataRow = SysMgr.DBMgr.DA.ExecuteQuery("Select CurrentUser, LastUser From Assets").Tables(0).Rows(0)
+        Assert.Equal(("", "Bob Brown - Day"), (Users("CurrentUser").ToString, Users("LastUser").ToString))
         Dim Master As DataTable = SysMgr.DBMgr.DA.ExecuteQuery("Select InventoryID, InventoriedBy From InventoryMaster").Tables(0)
         Assert.Equal("1234", Master.Rows.Cast(Of DataRow).Single()("InventoriedBy"))
         Assert.Equal(1, CInt(SysMgr.DBMgr.DA.ExecuteScalar("Select Count(*) From InventoryDetail Where TagID = 'E004010000005566' And InventoryID = '" & Master.Rows(0)("InventoryID") & "'")))

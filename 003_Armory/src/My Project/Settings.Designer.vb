@@ -62,7 +62,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(), _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
-         Global.System.Configuration.DefaultSettingValueAttribute("/root/Armory.sdf")> _
+         Global.System.Configuration.DefaultSettingValueAttribute("/tmp/armory/Armory.sdf")> _
         Public Property SQLCEFileLocation() As String
             Get
                 Return CType(Me("SQLCEFileLocation"), String)
@@ -122,7 +122,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(), _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
-         Global.System.Configuration.DefaultSettingValueAttribute("/root/")> _
+         Global.System.Configuration.DefaultSettingValueAttribute("/tmp/armory/")> _
         Public Property BackUpLocation() As String
             Get
                 Return CType(Me("BackUpLocation"), String)

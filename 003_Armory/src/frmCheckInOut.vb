@@ -221,9 +221,7 @@ Public Class frmCheckInOut
 
             ' Scanning is paused while a tag is processed. Each branch below must call StartReader
             ' again, or reading stays stopped.
-            If Me.RFIDReaderState = ReaderState.AutoScan Then
-                PauseReader()
-            End If
+            PauseReader()
 
             Select Case CurrentState
                 Case AppState.EmployeeBadge

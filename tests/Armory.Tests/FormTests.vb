@@ -16,6 +16,7 @@ Public Class FormTests
     Private Const Radio2 As String = "E004010000006678"
     Private Const Badge2 As String = "E004010000007789"
     Private Const Supervisor As String = "E004010000007799"
+    Private Const RifleR2 As String = "E004010000009999"
 
     ''' <summary>A new main database, an empty RFID field before the L400 stand-in, and Admin signed in.</summary>
     Public Sub New()
@@ -154,7 +155,7 @@ Public Class FormTests
         Assert.Equal(("Ann", "Lee", "77"), (Ann.FirstName, Ann.LastName, Ann.EmployeeId))
 
         ' Newer records, so the first asset and employee are not the last added; Bob holds "Rifle Range".
-        Assert.True(DBM.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = "E004010000009999", .SerialNumber = "R-2", .DateCheckedIn = #1/1/2024#, .InspectionDate1 = #1/2/2024#,
+        Assert.True(DBM.InsertAssRec(New AssetRecord With {.Type = "Rifle", .TagID = RifleR2, .SerialNumber = "R-2", .DateCheckedIn = #1/1/2024#, .InspectionDate1 = #1/2/2024#,
             .InspectionDate2 = #1/3/2024#, .InspectionDate3 = #1/4/2024#, .InserviceDate = #1/5/2020#}, ""))
         Assert.True(DBM.InsertEmployee(New EmployeeRecord With {.FirstName = "Bob", .LastName = "Fox", .TagID = "E004010000008888"}))
         DBM.DA.ExecuteNonQuery("Insert Into Qualifications (QualDescription) Values ('Rifle Range')")
@@ -177,17 +178,17 @@ Public Class FormTests
                                   End Sub)
         File.Delete(Path.Combine(Field, Rifle2))
         ' Re-tagged to the tag that R-2 holds, the rifle is refused and R-2 is left as it was.
-        Dim R2 As AssetRecord = DBM.GetAssetByTagID("E004010000009999")
+        Dim R2 As AssetRecord = DBM.GetAssetByTagID(RifleR2)
         frm.lvAssets.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Rifle2).Selected = True
-        PutTag("E004010000009999")
+        PutTag(RifleR2)
         InDialog(Of frmEditAsset)(AddressOf frm.btnEditAsset.PerformClick, Function(ea) ea.lblTagID.Text = Rifle2,
                                   Sub(ea)
                                       StartReaderLink(ea.llStartReader)
-                                      WaitFor(Function() ea.lblTagID.Text = "E004010000009999")
+                                      WaitFor(Function() ea.lblTagID.Text = RifleR2)
                                       ea.btnSave.PerformClick()
                                   End Sub)
-        File.Delete(Path.Combine(Field, "E004010000009999"))
-        Assert.Equal((R2.AssetID, R2.Shift), (DBM.GetAssetByTagID("E004010000009999").AssetID, DBM.GetAssetByTagID("E004010000009999").Shift))
+        File.Delete(Path.Combine(Field, RifleR2))
+        Assert.Equal((R2.AssetID, R2.Shift), (DBM.GetAssetByTagID(RifleR2).AssetID, DBM.GetAssetByTagID(RifleR2).Shift))
         Assert.Null(DBM.GetAssetByTagID(Rifle))
         Assert.Equal((Asset.AssetID, "R-9"), (DBM.GetAssetByTagID(Rifle2).AssetID, DBM.GetAssetByTagID(Rifle2).SerialNumber))
         Assert.Equal(2, CInt(DBM.DA.ExecuteScalar("Select Count(*) From Assets")))

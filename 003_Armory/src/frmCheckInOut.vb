@@ -706,6 +706,7 @@ Public Class frmCheckInOut
             If SysMgr.CurrentEmployee.FirstName.StartsWith("*") Then
                 CurrentState = AppState.ConfirmBadge
                 lblMessage.Text = "Scan Supervisor badge to confirm transaction"
+                If RFIDReaderState = ReaderState.Idle Then Call StartReader()
                 Dim i As Integer
                 ' Blocks here for up to 300 × 100 ms, about 30 seconds, waiting for a supervisor
                 ' badge. Application.DoEvents lets the queued BeginInvoke tag callbacks run on
@@ -718,10 +719,11 @@ Public Class frmCheckInOut
                         System.Threading.Thread.Sleep(100)
 
                     Else
-                        ' On timeout nothing is written and the scanned list stays in place.
-                        ' Pressing Save again resets BadgeRead and waits another 30 seconds.
+                        ' On timeout nothing is written and the scanned list stays in place. The
+                        ' reader stays paused until Save is pressed again, which resets BadgeRead,
+                        ' starts it and waits another 30 seconds.
+                        PauseReader()
                         MsgBox("No Supervisor badge was scanned - exiting without saving")
-                        SysMgr.DisableRFIDReader()
                         Exit Sub
                     End If
                 End While

@@ -96,16 +96,25 @@ Public Class FormTests
         Assert.Equal(("O", Ann.DB_ID, "Duty", "Duty"), (Asset.Disposition, Asset.CurrentUserID, Asset.CheckedOutFor, Asset.CheckedOutLocation))
         Assert.Equal(1, CInt(DBM.DA.ExecuteScalar("Select Count(*) From ActionLog Where Action = 'Item Checked OUT' And AssetID = 'Rifle - " & Asset.AssetID & "'")))
 
-        ' "*" before her name makes Ann's saves wait for a supervisor's badge, read in one poll with a radio once a wrong one has been refused.
+        ' "*" before her name makes Ann's saves wait for a supervisor's badge. When none comes within 30 s, one shown then is not read;
+        ' Save pressed again reads it, in one poll with a radio once a wrong one has been refused.
         DBM.DA.ExecuteNonQuery("Update Employees Set FirstName = '*Ann' Where FirstName = 'Ann'")
         PutTag(Badge)
         frm.btnCheckIn.PerformClick()
         WaitFor(Function() frm.lvAssets.Items.Count = 3)
+        Array.ForEach({Badge, Rifle, Radio}, Sub(t) File.Delete(Path.Combine(Field, t)))
+        Assert.Equal(1, AnsweringDialogs(Sub()
+                                             frm.btnSave.PerformClick()
+                                             Poll(Supervisor)
+                                             Later = Now.AddSeconds(1)
+                                             WaitFor(Function() Now > Later)
+                                         End Sub))
+        PutTag(Badge)
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  If frm.lblMessage.Text.StartsWith("Must be a supervisor") OrElse frm.lblMessage.Text.StartsWith("Employee not found") Then
                                      tmr.Stop()
-                                     Array.ForEach({Badge, Rifle, Radio}, Sub(t) File.Delete(Path.Combine(Field, t)))
+                                     File.Delete(Path.Combine(Field, Badge))
                                      Poll(Supervisor, Radio2)
                                  End If
                              End Sub

@@ -6,6 +6,7 @@ Imports System.Convert
 Imports System.Data
 Imports System.Data.OleDb
 Imports System.Data.SqlServerCe
+Imports System.Globalization
 
 Imports System.Threading
 Imports RenleTro.Logger
@@ -108,7 +109,7 @@ Namespace Data
                         ' RetryCnt is 1 on the first attempt, so error 1205 gets at most one
                         ' retry. A second failure is logged. And evaluates both sides, which is
                         ' harmless here.
-                        If OleEx.ErrorCode = 1205 And RetryCnt < 2 Then
+                        If IsDeadlockError(OleEx) And RetryCnt < 2 Then
                             ' Random.Next excludes its upper bound, so the pause is 200 to 499 ms.
                             ' It is taken while holding the lock.
                             Thread.Sleep(New Random().Next(200, 500))
@@ -154,7 +155,7 @@ Namespace Data
 
                         iRows = SqlCmd.ExecuteNonQuery
                     Catch OleEx As OleDbException
-                        If OleEx.ErrorCode = 1205 And RetryCnt < 2 Then
+                        If IsDeadlockError(OleEx) And RetryCnt < 2 Then
                             Thread.Sleep(New Random().Next(200, 500))
                             bRetry = True
                         Else
@@ -319,7 +320,7 @@ Namespace Data
 
         Public Shared Function AsValueString(ByVal DblVal As Double) _
                                As String
-            Return DblVal.ToString
+            Return DblVal.ToString(CultureInfo.InvariantCulture)
         End Function
 
         Public Shared Function AsValueString(ByVal LongVal As Int64) _
@@ -367,6 +368,13 @@ Namespace Data
             ' Nothing yields 0 through CType. Types that cannot be converted throw
             ' InvalidCastException.
             Return CType(Item, Integer)
+        End Function
+
+        Private Shared Function IsDeadlockError(ByVal OleEx As OleDbException) As Boolean
+            For Each OleErr As OleDbError In OleEx.Errors
+                If OleErr.NativeError = 1205 Then Return True
+            Next
+            Return False
         End Function
 
         Public Sub LogException(ByVal Ex As Exception, ByVal CmdText As String)

@@ -96,10 +96,11 @@ Namespace Data
                     Try
                         RetryCnt += 1
 
-                        Dim SqlCmd As SqlCeCommand = mSqlConnection.CreateCommand()
-                        SqlCmd.CommandText = CmdText
+                        Using SqlCmd As SqlCeCommand = mSqlConnection.CreateCommand()
+                            SqlCmd.CommandText = CmdText
 
-                        iRows = SqlCmd.ExecuteNonQuery
+                            iRows = SqlCmd.ExecuteNonQuery
+                        End Using
                     Catch SqlEx As SqlCeException
                         ' The check uses NativeError. The first attempt has RetryCnt 1, so there
                         ' is at most one retry before the error is logged. Both operands of And
@@ -315,7 +316,7 @@ Namespace Data
 
         Public Shared Function AsValueString(ByVal DblVal As Double) _
                                As String
-            Return DblVal.ToString
+            Return DblVal.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Public Shared Function AsValueString(ByVal LongVal As Int64) _

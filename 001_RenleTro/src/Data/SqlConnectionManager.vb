@@ -81,12 +81,13 @@ Namespace Data
                 Do
                     Try
                         Lap += 1
+                        Retry = False
                         Dim Cmd As SqlCommand = mSqlConnection.CreateCommand()
                         Cmd.CommandText = CmdText
                         nUpdated = Cmd.ExecuteNonQuery()
                     Catch sql_ex As SqlException
                         ' Only the first attempt (Lap = 1) can be retried.
-                        If sql_ex.ErrorCode = 1205 And Lap < 2 Then
+                        If sql_ex.Number = 1205 And Lap < 2 Then
                             ' Random.Next excludes the upper bound, so the wait is 200 to 499 ms.
                             System.Threading.Thread.Sleep(New Random().Next(200, 500))
                             Retry = True
@@ -116,10 +117,11 @@ Namespace Data
                 Do
                     Try
                         Lap += 1
+                        Retry = False
                         SqlCmd.CommandText = CmdText
                         nUpdated = SqlCmd.ExecuteNonQuery()
                     Catch sql_ex As SqlException
-                        If sql_ex.ErrorCode = 1205 And Lap < 2 Then
+                        If sql_ex.Number = 1205 And Lap < 2 Then
                             System.Threading.Thread.Sleep(New Random().Next(200, 500))
                             Retry = True
                         Else
@@ -244,7 +246,7 @@ Namespace Data
             Return IntVal.ToString()
         End Function
         Public Shared Function AsValueString(ByVal DblVal As Double) As String
-            Return DblVal.ToString()
+            Return DblVal.ToString(System.Globalization.CultureInfo.InvariantCulture)
         End Function
         Public Shared Function AsValueString(ByVal LongVal As Int64) As String
             Return LongVal.ToString()

@@ -77,7 +77,6 @@ Namespace Logger
         '---[ PROTECTED: MEMBER METHODS ]----------------------------------------------------------------------------------------------------------
         Protected Friend Overrides Function LogMessage(ByVal Timestamp As Date, ByVal Level As LogLevel, ByVal Fmt As String, ByVal ParamArray Params() As Object) As Boolean
             Try
-                Dim S As String = String.Format(Fmt, Params)
                 Return LogMessageToFile(Timestamp, FormatMessage(Timestamp, Level, Fmt, Params))
             Catch ex As Exception
 

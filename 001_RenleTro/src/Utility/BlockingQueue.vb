@@ -3,7 +3,7 @@ Imports System.Diagnostics.Contracts
 
 Namespace Utility
     ''' <summary>
-    ''' Fixed-capacity circular buffer. The blocking and Try methods test mCount, then move items
+    ''' Fixed-capacity circular buffer. The blocking and Try methods test mCount under mSyncRoot, then move items
     ''' through PutObject and GetObject. Those two update the buffer, the count and both events
     ''' under mSyncRoot, as do Peek and TryPeek.
     ''' </summary>
@@ -166,7 +166,14 @@ Namespace Utility
         ''' <remarks>This overload is provided for when the default operation of waiting forever [Queue.Enqueue(Item)] is not desired.</remarks>
         Public Sub Enqueue(ByVal Item As T, ByVal millisecondsTimeout As Integer)
             ' While the Queue is full, wait for it to be signaled that there is room in the queue
-            While mCount = mSize
+            While True
+                SyncLock mSyncRoot
+                    If mCount < mSize Then
+                        ' Put the object into the queue
+                        PutObject(Item)
+                        Return
+                    End If
+                End SyncLock
                 ' millisecondsTimeout is passed ByRef, so each wait shrinks this local copy by the
                 ' time spent. The loop's total wait therefore stays within the caller's original
                 ' timeout, and 0 fails at once when the queue is full.
@@ -176,8 +183,6 @@ Namespace Utility
                     Throw New TimeoutException
                 End If
             End While
-            ' Put the object into the queue
-            PutObject(Item)
         End Sub
 
         ' Try methods
@@ -192,10 +197,12 @@ Namespace Utility
         ''' </remarks>
         Public Overridable Function TryEnqueue(ByVal Item As T) As Boolean
             ' Put the item into the queue if not full
-            If mCount < mSize Then
-                PutObject(Item)
-                Return True
-            End If
+            SyncLock mSyncRoot
+                If mCount < mSize Then
+                    PutObject(Item)
+                    Return True
+                End If
+            End SyncLock
             ' A full queue returns False at once, without waiting or changing either event.
             Return False
         End Function
@@ -211,16 +218,21 @@ Namespace Utility
         ''' </remarks>
         Public Overridable Function TryEnqueue(ByVal Item As T, ByVal millisecondsTimeout As Integer) As Boolean
             ' While the Queue is full and the timeout has not yet passed, wait for it to be signaled that there is room in the queue
-            While mCount >= mSize
+            While True
+                SyncLock mSyncRoot
+                    If mCount < mSize Then
+                        ' Put the object into the queue
+                        PutObject(Item)
+                        Return True
+                    End If
+                End SyncLock
                 ' Same shrinking timeout as Enqueue: -1 waits without limit, and 0 returns False
                 ' at once if the queue is full.
                 If Not WaitOnManualResetEvent(mWaitEnqueue, millisecondsTimeout) Then
                     Return False
                 End If
             End While
-            ' Put the object into the queue
-            PutObject(Item)
-            Return True
+            Return False
         End Function
 
 #End Region
@@ -245,15 +257,20 @@ Namespace Utility
         Public Function Dequeue(ByVal millisecondsTimeout As Integer) As T
             ' While queue is empty, wait for it to be signaled that
             ' there is at least one item in the queue
-            While mCount = 0
+            While True
+                SyncLock mSyncRoot
+                    If mCount > 0 Then
+                        ' Get the object from the queue
+                        Return GetObject()
+                    End If
+                End SyncLock
                 ' The queue is still empty when the time runs out. Dequeue() passes -1 and so
                 ' never reaches this.
                 If Not WaitOnManualResetEvent(mWaitDequeue, millisecondsTimeout) Then
                     Throw New TimeoutException
                 End If
             End While
-            ' Get the object from the queue
-            Return GetObject()
+            Return Nothing
         End Function
 
         ' Try methods
@@ -265,11 +282,13 @@ Namespace Utility
         ''' <remarks>This method will never block.</remarks>            
         Public Function TryDequeue(ByRef Item As T) As Boolean
             ' If the queue is not empty
-            If mCount > 0 Then
-                ' Dequeue the item from the queue
-                Item = GetObject()
-                Return True
-            End If
+            SyncLock mSyncRoot
+                If mCount > 0 Then
+                    ' Dequeue the item from the queue
+                    Item = GetObject()
+                    Return True
+                End If
+            End SyncLock
             ' Item gets the default of T (Nothing, or zero for value types), so the ByRef argument
             ' does not keep the caller's old value.
             Item = Nothing
@@ -284,16 +303,21 @@ Namespace Utility
         ''' <remarks>This method will never block if the timeout is zero.</remarks>
         Public Function TryDequeue(ByRef Item As T, ByVal millisecondsTimeout As Integer) As Boolean
             ' While the queue is empty and the timeout has not yet passed, wait for it to be signaled that there is at least one item in the queue
-            While mCount = 0
+            While True
+                SyncLock mSyncRoot
+                    If mCount > 0 Then
+                        ' Dequeue the item from the queue
+                        Item = GetObject()
+                        Return True
+                    End If
+                End SyncLock
                 If Not WaitOnManualResetEvent(mWaitDequeue, millisecondsTimeout) Then
                     ' Same default value as the non-waiting TryDequeue when the wait times out.
                     Item = Nothing
                     Return False
                 End If
             End While
-            ' Dequeue the item from the queue
-            Item = GetObject()
-            Return True
+            Return False
         End Function
 
 #End Region
@@ -355,14 +379,19 @@ Namespace Utility
         Public Sub Clear()
             ' Resetting head and tail to 0 together with the count keeps mTail = (mHead + mCount)
             ' Mod mSize.
-            mCount = 0
-            mHead = 0
-            mTail = 0
-            ' Clearing every slot drops the queue's references, so discarded items can be
-            ' collected.
-            For i As Integer = 0 To mBuffer.Length - 1
-                mBuffer(i) = Nothing
-            Next
+            SyncLock mSyncRoot
+                mCount = 0
+                mHead = 0
+                mTail = 0
+                ' Clearing every slot drops the queue's references, so discarded items can be
+                ' collected.
+                For i As Integer = 0 To mBuffer.Length - 1
+                    mBuffer(i) = Nothing
+                Next
+                ' The queue is empty and not full
+                mWaitDequeue.Reset()
+                mWaitEnqueue.Set()
+            End SyncLock
         End Sub
 
 #End Region

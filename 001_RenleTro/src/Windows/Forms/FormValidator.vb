@@ -235,6 +235,7 @@ Namespace Windows.Forms
 
             If Not iCtrl Is Nothing Then
                 Dim iVCI As ValidationControlInfo = TryCast(iCtrl.Tag, ValidationControlInfo)
+                If iVCI Is Nothing Then Return
 
                 If iVCI.AutoTrim Then
                     iCtrl.Text = iCtrl.Text.Trim

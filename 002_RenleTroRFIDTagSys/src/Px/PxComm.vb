@@ -442,7 +442,7 @@ Public Class PxComm
                 ISOCmdExec = True
             Else
                 Rsp.SetData(Rsp.Data)
-                ISOCmdExec = True
+                ISOCmdExec = False
             End If
         End If
     End Function
@@ -557,7 +557,9 @@ Public Class PxComm
             ' The reply must be six bytes longer than the block count, and the status bytes start
             ' at offset 6. After Array.Reverse, BlockStatus(0) holds the byte that came last in
             ' the reply.
-            If ISOResp.Data.Length = NumberOfBlocks + 6 Then
+            If ISOResp.IsError Then
+                mError = ISOResp.ErrId
+            ElseIf ISOResp.Data IsNot Nothing AndAlso ISOResp.Data.Length = NumberOfBlocks + 6 Then
                 ReDim BlockStatus(NumberOfBlocks - 1)
                 Array.Copy(ISOResp.Data, 6, BlockStatus, 0, NumberOfBlocks)
                 Array.Reverse(BlockStatus)
@@ -582,7 +584,9 @@ Public Class PxComm
         ISOCmd.SetData(bw.Data)
 
         If ISOCmdExec(PxISO15693CommandFlags.WaitReply, ISOCmd, ISOResp) Then
-            If ISOResp.Data.Length = NumberOfBlocks + 6 Then
+            If ISOResp.IsError Then
+                mError = ISOResp.ErrId
+            ElseIf ISOResp.Data IsNot Nothing AndAlso ISOResp.Data.Length = NumberOfBlocks + 6 Then
                 ReDim BlockStatus(NumberOfBlocks - 1)
                 Array.Copy(ISOResp.Data, 6, BlockStatus, 0, NumberOfBlocks)
                 Array.Reverse(BlockStatus)
@@ -800,7 +804,7 @@ Public Class PxComm
         Dim ISOResp As ISO15693Response = Nothing
 
         If WriteOptionFlag Then ISOCmd.Flags = ISOCmd.Flags Or RequestFlags.Option
-        ReDim Preserve BlockData(BlockSize - 1)
+        ReDim Preserve BlockData(CInt(NumberofBlocks) * BlockSize - 1)
 
         Dim bw As New ByteWriter(True)
         bw.Write(UID)
@@ -1356,7 +1360,7 @@ Public Class PxComm
         Dim Status As Boolean = False
         Rsp = Nothing
         ' Any exception thrown while sending or receiving is caught here and the method returns
-        ' False. mError is not written on that path, so it keeps whatever value it held before.
+        ' False. mError is set to -1 on that path, reporting that the reader could not be reached.
         Try
             DebugPrintPxPayload("Tx", Cmd)
             If mStxE2.TxCommand(Cmd) Then
@@ -1386,6 +1390,7 @@ Public Class PxComm
                 mError = -2  'HL Command Tx Failed
             End If
         Catch ex As Exception
+            mError = -1
         End Try
         Return Status
     End Function

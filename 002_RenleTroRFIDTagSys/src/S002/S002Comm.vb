@@ -256,8 +256,7 @@ Namespace S002
 
             If TxCmdRxRsp(cmd, rsp) Then
                 If rsp.Data IsNot Nothing AndAlso rsp.Data.Count = 1 AndAlso rsp.Data(0).Length = 4 Then
-                    IOStatus = New S00xIO
-                    S00xIO.TryParse(rsp.Data(0))
+                    IOStatus = S00xIO.TryParse(rsp.Data(0))
                     Success = True
                 End If
             End If
@@ -641,7 +640,7 @@ Namespace S002
                         mError = rsp.Data(0)(0)
                     End If
                 Else
-                    Success = True
+                    mError = COMMREADERERROR
                 End If
             End If
             Return Success
@@ -1014,7 +1013,7 @@ Namespace S002
                 ISOCmd.Flags = ISOCmd.Flags Or RequestFlags.OptionFlag
             End If
 
-            ReDim Preserve BlockData(BlockSize - 1)
+            ReDim Preserve BlockData(CInt(NumberofBlocks) * BlockSize - 1)
 
             Dim bw As New ByteWriter(True)
             bw.Write(UID)
@@ -1418,11 +1417,11 @@ Namespace S002
             Return C270ReadBlocks(C270ReadType.UnselectedRW, FirstBlock, NumBlocks, FamilyCode, ApplicationNumber, 0, BlockData)
         End Function
 
-        Public Function C270SelectedReadBlocks(ByVal FirstBlock As Byte, ByVal NumBlocks As Byte, ByVal TimeSlot As Byte, ByVal BlockData As Byte()) As Boolean
+        Public Function C270SelectedReadBlocks(ByVal FirstBlock As Byte, ByVal NumBlocks As Byte, ByVal TimeSlot As Byte, ByRef BlockData As Byte()) As Boolean
             Return C270ReadBlocks(C270ReadType.SelectedRW, FirstBlock, NumBlocks, 0, 0, TimeSlot, BlockData)
         End Function
 
-        Public Function C270SelectedReadBlocks(ByVal FirstBlock As Byte, ByVal NumBlocks As Byte, ByVal TimeSlot As Byte, ByVal BlockData As UInt32()) As Boolean
+        Public Function C270SelectedReadBlocks(ByVal FirstBlock As Byte, ByVal NumBlocks As Byte, ByVal TimeSlot As Byte, ByRef BlockData As UInt32()) As Boolean
             Return C270ReadBlocks(C270ReadType.SelectedRW, FirstBlock, NumBlocks, 0, 0, TimeSlot, BlockData)
         End Function
 
@@ -1690,7 +1689,7 @@ Namespace S002
             Dim success As Boolean = False
             Rsp = Nothing
             ' An exception raised during send or receive is caught here. The function then returns
-            ' False, Rsp may be Nothing, and mError keeps the value it had before the call.
+            ' False, Rsp may be Nothing, and mError is set to COMMPORTERROR.
             Try
                 DebugPrintS00xPayload("Tx", Cmd)
 
@@ -1724,6 +1723,7 @@ Namespace S002
                 End If
 
             Catch ex As Exception
+                mError = COMMPORTERROR
             End Try
             Return success
         End Function

@@ -140,6 +140,7 @@ Public Class S004Comm
 
                     ElseIf oRsp.Data(0).Length > 1 Then
                         RFTagType = oRsp.Data(0)(0)
+                        bRV = True
                         Select Case RFTagType
 
                             Case TagType.C218
@@ -480,7 +481,7 @@ Public Class S004Comm
                         ByVal BlockData As Byte(), ByVal BlockSize As Byte, ByVal WriteOptionFlag As Boolean, ByVal WithUID As Boolean) As Boolean
         Dim bRV As Boolean = False
 
-        Dim oISOCmd As New ISO15693Command(RequestFlags.AddressFlag Or RequestFlags.HighDataRate Or RequestFlags.SingleSubC, ISO15693.CommandId.WriteSingleBlock)
+        Dim oISOCmd As New ISO15693Command(RequestFlags.HighDataRate Or RequestFlags.SingleSubC, ISO15693.CommandId.WriteSingleBlock)
         Dim oISORsp As ISO15693Response = Nothing
 
         ' BlockData is passed ByVal, so this resize affects only the local copy. Short data is
@@ -522,7 +523,7 @@ Public Class S004Comm
 
         If WriteOptionFlag Then oISOCmd.Flags = oISOCmd.Flags Or RequestFlags.OptionFlag
 
-        ReDim Preserve BlockData(BlockSize - 1)
+        ReDim Preserve BlockData(CInt(NumberofBlocks) * BlockSize - 1)
         Dim w As New ByteWriter(True)
         w.Write(UID)
         w.Write(FirstBlockNumber)
@@ -560,8 +561,8 @@ Public Class S004Comm
         Dim MaxBlocksToRx As Integer = 72 \ BlockSize
         ' With BlocksToRead = 0 this is an empty array. The loop then does not run and the call
         ' returns True with no data.
-        Dim TempData(((BlocksToRead * BlockSize) - 1)) As Byte
-        Dim StopBlock As Integer = (StartBlock + BlocksToRead) - 1
+        Dim TempData(((CInt(BlocksToRead) * BlockSize) - 1)) As Byte
+        Dim StopBlock As Integer = (CInt(StartBlock) + BlocksToRead) - 1
         For Blk As Integer = StartBlock To StopBlock Step MaxBlocksToRx
             Dim NumBlocks As Integer = MaxBlocksToRx
             ' Only the last chunk is shortened, so that it ends exactly on StopBlock.
@@ -829,6 +830,7 @@ Public Class S004Comm
                 mError = 2
             End If
         Catch ex As Exception
+            mError = 1
         End Try
 
         Return bRV

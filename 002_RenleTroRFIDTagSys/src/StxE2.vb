@@ -53,8 +53,8 @@ Public Class StxE2
 
     Public Sub Disconnect()
         If mRdrCom IsNot Nothing Then
+            RemoveHandler mRdrCom.DataRx, AddressOf mRdrCom_DataRx
             If mRdrCom.IsConnected Then
-                RemoveHandler mRdrCom.DataRx, AddressOf mRdrCom_DataRx
                 mRdrCom.Disconnect()
             End If
         End If
@@ -137,6 +137,7 @@ Public Class StxE2Frame
         mHeader = Frame.Header
         mAdrs = Frame.Adrs
         mFrameId = Frame.FrameId
+        mIsVariableLength = Frame.IsVariableLength
         SetData(Frame.Data)
     End Sub
 
@@ -314,12 +315,17 @@ Public Class StxE2Frame
             Case StxE2FrameType.STANDARD, StxE2FrameType.NOTSECURED
                 Bytes(1) = mAdrs
                 Bytes(2) = mFrameId
-                Bytes(3) = Me.DataLen
+                Bytes(3) = If(mIsVariableLength, CByte(255), Me.DataLen)
                 Index = HeaderLength
                 For Each Chunk In mData
+                    If mIsVariableLength Then
+                        Bytes(Index) = CByte(Chunk.Length)
+                        Index += 1
+                    End If
                     Array.Copy(Chunk, 0, Bytes, Index, Chunk.Length)
                     Index += Chunk.Length
                 Next
+                If mIsVariableLength Then Bytes(Index) = 255
                 ' NOTSECURED frames carry no CRC.
                 If FrameType = StxE2FrameType.STANDARD Then
                     ' The CRC runs from byte 1 to Bytes.Length - 3, so it skips the header and the
@@ -330,12 +336,17 @@ Public Class StxE2Frame
 
             Case StxE2FrameType.FASTMODE, StxE2FrameType.NOTADDRESSED
                 Bytes(1) = mFrameId
-                Bytes(2) = Me.DataLen
+                Bytes(2) = If(mIsVariableLength, CByte(255), Me.DataLen)
                 Index = HeaderLength
                 For Each Chunk In mData
+                    If mIsVariableLength Then
+                        Bytes(Index) = CByte(Chunk.Length)
+                        Index += 1
+                    End If
                     Array.Copy(Chunk, 0, Bytes, Index, Chunk.Length)
                     Index += Chunk.Length
                 Next
+                If mIsVariableLength Then Bytes(Index) = 255
                 ' FASTMODE frames carry no CRC.
                 If FrameType = StxE2FrameType.NOTADDRESSED Then
                     ArrayEx.PutInReverse(BitConverter.GetBytes(CalcCRC(Bytes, 1, Bytes.Length - 3)), Bytes, Bytes.Length - 2)
@@ -459,6 +470,7 @@ Public Class StxE2Frame
                 Index += Len + 1   ' Go to next data length
             Loop
             If Not FoundFrameEnd Then Return Nothing                            ' No have all the data yet
+            If Bytes.Length < Frame.FrameLength Then Return Nothing              ' No have all the data yet
         Else                                                                    ' Fixed length Data
             Frame.IsVariableLength = False
             ' Needs the whole frame including any CRC bytes; for STANDARD with DataLen 5 that is 6

@@ -47,8 +47,8 @@ Public Class StxNG
 
     Public Sub Disconnect()
         If mRdrCom IsNot Nothing Then
+            RemoveHandler mRdrCom.DataRx, AddressOf mRdrCom_DataRx
             If mRdrCom.IsConnected Then
-                RemoveHandler mRdrCom.DataRx, AddressOf mRdrCom_DataRx
                 mRdrCom.Disconnect()
             End If
         End If

@@ -196,7 +196,7 @@ Public Class ActiveSyncManager
             Return OutFilePath
 
         Catch ex As Exception
-            Throw New Exception("Error copying file to the desktop", ex.InnerException)
+            Throw New Exception("Error copying file to the desktop", ex)
         End Try
 
     End Function
@@ -204,6 +204,7 @@ Public Class ActiveSyncManager
         Try
             mRAPI.Connect(True)
             mRAPI.CreateDeviceShortcut(Folder, SCName)
+            Return True
         Catch ex As Exception
             Throw New Exception("Error creating shortcut on handheld device:  " & ex.Message, ex.InnerException)
         End Try
@@ -300,7 +301,7 @@ Public Class ActiveSyncManager
 
             Return OutFilePath
         Catch ex As Exception
-            Throw New Exception("Error copying file to the HandHeld")
+            Throw New Exception("Error copying file to the HandHeld", ex)
         End Try
     End Function
     ''' <summary>
@@ -342,19 +343,26 @@ Public Class ActiveSyncManager
         Dim FileName As String = "MoveItem_*.*"
         Try
             Dim files As FileList
-            Dim fn As String
-            files = mRAPI.EnumFiles("MoveItem_*.*")
-            For Each fn In files
-            Next
-            If mRAPI.DeviceFileExists(Globals.HandHeldDirectory & FileName) Then
-                Dim DesktopFilename As String
-                DesktopFilename = getUniqueFileName(FileName)
-                mRAPI.CopyFileFromDevice(Globals.DeskTopDirectory & DesktopFilename, Globals.HandHeldDirectory & FileName, True)
-                ' The device file is deleted only after the copy returns. If the copy throws, the
-                ' file stays on the device and FileTransferError is raised instead.
-                mRAPI.DeleteDeviceFile(Globals.HandHeldDirectory & FileName)
+            Dim fn As FileInformation
+            Dim bRetrieved As Boolean = False
+            files = mRAPI.EnumFiles(Globals.HandHeldDirectory & FileName)
+            If Not IsNothing(files) Then
+                For Each fn In files
+                    FileName = fn.FileName
+                    If mRAPI.DeviceFileExists(Globals.HandHeldDirectory & FileName) Then
+                        Dim DesktopFilename As String
+                        DesktopFilename = getUniqueFileName(FileName)
+                        mRAPI.CopyFileFromDevice(Globals.DeskTopDirectory & DesktopFilename, Globals.HandHeldDirectory & FileName, True)
+                        ' The device file is deleted only after the copy returns. If the copy throws, the
+                        ' file stays on the device and FileTransferError is raised instead.
+                        mRAPI.DeleteDeviceFile(Globals.HandHeldDirectory & FileName)
+                        mCurrentMoveFileName = DesktopFilename
+                        bRetrieved = True
+                    End If
+                Next
+            End If
+            If bRetrieved Then
                 RaiseEvent FileTransfered(Me, FileTransferStatus.MoveItemsRetrieved)
-                mCurrentMoveFileName = DesktopFilename
             Else
                 RaiseEvent FileTransfered(Me, FileTransferStatus.MoveItemsNotPresent)
             End If
@@ -413,15 +421,14 @@ Public Class ActiveSyncManager
     End Sub
 
     ''' <summary>
-    ''' Adds the rounded seconds since midnight before the extension, so "LocationUpdates.txt" at
-    ''' 12:00:00 becomes "LocationUpdates_43200.txt". Two calls in the same second, or at the same
-    ''' time on different days, give the same name, and the later copy overwrites the earlier one.
+    ''' Adds the current tick count before the extension, so "LocationUpdates.txt" becomes
+    ''' "LocationUpdates_<ticks>.txt" and each call gives a new name.
     ''' Only the text before the first dot and between the first and second dots is used, so "a.b.c"
     ''' loses ".c" and a name with no dot throws.
     ''' </summary>
     Private Function getUniqueFileName(ByVal FileName As String) As String
         Dim FileNames() As String = FileName.Split("."c)
-        Return String.Format("{0}_{1}.{2}", FileNames(0), Math.Round(Now.TimeOfDay.TotalSeconds).ToString, FileNames(1))
+        Return String.Format("{0}_{1}.{2}", FileNames(0), Now.Ticks.ToString, FileNames(1))
     End Function
 
 

@@ -199,6 +199,9 @@ Public Class ActiveSyncManager1
         End If
 
         If mRAPI IsNot Nothing Then
+            If mRAPI.Connected Then
+                mRAPI.Disconnect()
+            End If
             mRAPI = Nothing
         End If
 
@@ -301,7 +304,7 @@ Public Class ActiveSyncManager1
             End If
             Return returnfile
         Catch ex As Exception
-            Throw New Exception("Error copying file to the desktop", ex.InnerException)
+            Throw New Exception("Error copying file to the desktop", ex)
         End Try
 
     End Function
@@ -310,6 +313,7 @@ Public Class ActiveSyncManager1
         Try
             mRAPI.Connect(True)
             mRAPI.CreateDeviceShortcut(Folder, SCName)
+            Return True
         Catch ex As Exception
             Throw New Exception("Error creating shortcut on handheld device:  " + ex.Message, ex.InnerException)
         End Try
@@ -403,7 +407,7 @@ Public Class ActiveSyncManager1
             End If
             Return returnfile
         Catch ex As Exception
-            Throw New Exception("Error copying file to the HandHeld")
+            Throw New Exception("Error copying file to the HandHeld", ex)
         End Try
     End Function
 
@@ -463,14 +467,19 @@ Public Class ActiveSyncManager1
 
         Try
             '******** Change To List Methodology (incase more than one exists)
-            Files = mRAPI.EnumFiles("MoveItem_*.*")
-            For Each FileName In Files
-            Next
+            Files = mRAPI.EnumFiles(Globals.HandHeldDirectory + SearchPattern)
+            FileName = Nothing
+            If Files IsNot Nothing Then
+                For Each fi As OpenNETCF.Desktop.Communication.FileInformation In Files
+                    FileName = fi.FileName
+                    Exit For
+                Next
+            End If
 
-            If (mRAPI.DeviceFileExists(Globals.HandHeldDirectory + SearchPattern)) Then
-                NewFile = getUniqueFileName(SearchPattern)
-                mRAPI.CopyFileFromDevice(Globals.DeskTopDirectory + NewFile, Globals.HandHeldDirectory + SearchPattern, True)
-                mRAPI.DeleteDeviceFile(Globals.HandHeldDirectory + SearchPattern)
+            If (FileName IsNot Nothing AndAlso mRAPI.DeviceFileExists(Globals.HandHeldDirectory + FileName)) Then
+                NewFile = getUniqueFileName(FileName)
+                mRAPI.CopyFileFromDevice(Globals.DeskTopDirectory + NewFile, Globals.HandHeldDirectory + FileName, True)
+                mRAPI.DeleteDeviceFile(Globals.HandHeldDirectory + FileName)
 
 
                 RaiseEvent FileTransfered(Me, FileTransferStatus.MoveItemsRetrieved)
@@ -496,9 +505,8 @@ Public Class ActiveSyncManager1
 
         Try
             If (mRAPI.DeviceFileExists(Globals.HandHeldDirectory + SearchPattern)) Then
-                ' At 12:34:56 this gives "LocationUpdates_45296.txt". The number is seconds
-                ' since midnight, so it repeats every day, and two retrievals in the same
-                ' second get the same name.
+                ' This gives a name such as "LocationUpdates_<ticks>.txt". The number is the
+                ' current tick count, so each retrieval gets a new name.
                 NewFile = getUniqueFileName(SearchPattern)
                 mRAPI.CopyFileFromDevice(Globals.DeskTopDirectory + NewFile, Globals.HandHeldDirectory + SearchPattern, True)
                 ' The device file is deleted only after the copy returns, so a copy that
@@ -559,16 +567,15 @@ Public Class ActiveSyncManager1
     ''' Adds a portion of the current time at the end of a file to prevent overwrite
     ''' </summary>
     ''' <param name="FileName">The filename to add the portion of the current time to.</param>
-    ''' <returns>Filename.(current number of seconds as signed int64)</returns>
+    ''' <returns>Filename.(current number of ticks as signed int64)</returns>
     ''' <remarks></remarks>
     Private Function getUniqueFileName(ByVal FileName As String) As String
         ' Only the parts before the first and second dot are kept. "a.b.txt" gives "a_N.b",
         ' and a name with no dot fails on temp(1).
         Dim temp() As String = FileName.Split("."c)
 
-        ' TotalSeconds is rounded to a whole number from 0 to 86400 and printed with no
-        ' decimals.
-        Return String.Format("{0}_{1}.{2}", temp(0), Math.Round(Now.TimeOfDay.TotalSeconds).ToString, temp(1))
+        ' Now.Ticks is printed as a whole number with no decimals.
+        Return String.Format("{0}_{1}.{2}", temp(0), Now.Ticks.ToString, temp(1))
 
     End Function
 #End Region

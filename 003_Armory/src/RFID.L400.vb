@@ -351,6 +351,8 @@ Public Class L400Controller
 
         TagDataStatus = HandleWriteTagData(p1stBlock, NbrOfBlks, BlkData, TID)
 
+        Return TagDataStatus
+
     End Function
 
     Public Function WriteTag(ByVal TagData() As Byte, ByVal TID() As Byte) As Boolean
@@ -401,6 +403,7 @@ Public Class L400Controller
 
         Catch ex As Exception
             AppLogger.LogMsgUncond(LogLevel.ERR, "Error in L400InitEntry:  {0}", ex.Message)
+            TagWritten = False
         End Try
 
         Return TagWritten
@@ -452,13 +455,13 @@ Public Class L400Controller
             If TagData IsNot Nothing Then
 
 
-                Dim Length As Long = TagData.Length
+                Dim Length As Long = myUTF8Encoding.GetByteCount(TagData)
                 Dim Interval As Long = BlockSize
                 Dim divisions As Short = CType(Length \ Interval, Short)
                 Dim extra As Long
                 Dim tag As String = "   "
 
-                ' Pads to a multiple of 4 with spaces: 10 characters with BlockSize 4 gives
+                ' Pads to a multiple of 4 with spaces: 10 UTF-8 bytes with BlockSize 4 gives
                 ' extra 2, so 2 spaces are added, making 12. This assumes BlockSize is 4, so 4
                 ' - extra stays between 1 and 3 and fits the three-space pad string.
                 Dim remainder As Long = Math.DivRem(Length, Interval, extra)
@@ -486,7 +489,7 @@ Public Class L400Controller
                 End If
 
 
-                ScanOn = L400Comm.RFIsOn(ScanOn)
+                L400Comm.RFIsOn(ScanOn)
 
                 If ScanOn = False Then
                     ScanOn = L400Comm.TurnRFOn
@@ -499,7 +502,7 @@ Public Class L400Controller
                         L400Comm.ReadStop()
                     End If
 
-                    For pos As Byte = 0 To cnt
+                    For pos As Integer = 0 To cnt
                         Data(0) = data8(pos * 4)
                         Data(1) = data8(pos * 4 + 1)
                         Data(2) = data8(pos * 4 + 2)
@@ -738,13 +741,14 @@ Public Class L400Controller
             Try
 
                 ' The sort is by string, so "COM10" is tried before "COM2". The first port
-                ' that answers SystemGetInformation at 115200 baud is kept.
+                ' that answers SystemGetInformation is kept; ComPort is tried at BaudRate when
+                ' that is set, and other ports at 115200 baud.
                 Array.Sort(Comports)
 
                 For Each Com As String In Comports
                     Try
                         AppLogger.LogMsgUncond(LogLevel.DEBUG, "trying com " & Com)
-                        mL400.ConnectSerial(Com, 115200)
+                        mL400.ConnectSerial(Com, If(mBaudRate > 0 AndAlso String.Equals(Com, mComPort, StringComparison.OrdinalIgnoreCase), mBaudRate, 115200))
                         connectStatus = mL400.SystemGetInformation(Nothing)
                         If connectStatus = True Then
                             AppLogger.LogMsgUncond(LogLevel.DEBUG, "Found on " & Com)
@@ -1112,7 +1116,7 @@ Public Class L400Controller
 
 
         Catch ex As Exception
-
+            AppLogger.LogMsgUncond(LogLevel.ERR, "Error in GetUserMemory:  {0}", ex.Message)
         End Try
 
         Return mTagUserMemory
@@ -1135,7 +1139,7 @@ Public Class L400Controller
         End If
 
 
-        RFisOn = L400Comm.RFIsOn(RFisOn)
+        L400Comm.RFIsOn(RFisOn)
 
         If Not RFisOn Then
             RFisOn = L400Comm.TurnRFOn()
@@ -1146,10 +1150,9 @@ Public Class L400Controller
         End If
         Dim c As Integer
 
-        ' BlksToWrite is a byte count. / is floating division, and the bound is converted to
-        ' the Integer counter with round-to-even. For example, 10 / 4 = 2.5 runs to block 2,
-        ' and 14 / 4 = 3.5 runs to block 4.
-        For c = p1stBlk To BlksToWrite / 4
+        ' BlksToWrite is a byte count, and only whole 4-byte blocks are written. For example,
+        ' 8 bytes run to block 1, and 14 bytes run to block 2.
+        For c = p1stBlk To (BlksToWrite \ 4) - 1
 
 
             ' Data is indexed by absolute block number, so it must also hold bytes for blocks
@@ -1160,6 +1163,9 @@ Public Class L400Controller
             WrtBlks(2) = Data((c * 4) + 2)
             WrtBlks(3) = Data((c * 4) + 3)
             DataWritten = mL400.ISO15693WriteSingleBlock(c, WrtBlks, pTID)
+            If Not DataWritten Then
+                Return False
+            End If
 
         Next
 
@@ -1203,6 +1209,10 @@ Public Class L400Controller
             l400 = Nothing
         Catch ex As Exception
             status = False
+            Try
+                If l400 IsNot Nothing AndAlso l400.IsConnected Then l400.Disconnect()
+            Catch
+            End Try
         End Try
 
         Return status

@@ -46,6 +46,7 @@ Public Class S002Controller
     Private mAutoScanning As Boolean = False
     Private mS00xControlThread As Thread
     Private mAutoScanEvent As ManualResetEvent
+    Private mReaderLock As New Object
 
 #End Region
 
@@ -166,7 +167,11 @@ ThreadIdle:
                     ShutDownThread = True
 
                 ElseIf (WaitHandle.WaitAny(WaitHandles, mWakeupInterval, False) = 258) Then
-                    If Not mS002.UpdateReaderInfo Then
+                    Dim bInfoResult As Boolean
+                    SyncLock mReaderLock
+                        bInfoResult = mS002.UpdateReaderInfo
+                    End SyncLock
+                    If Not bInfoResult Then
                         mErrorCode = mS002.LastStatusCode
                         mErrorMessage = mS002.LastStatusMessage
                         RaiseEvent StatusChange(Me, ReaderTask.Errored)
@@ -187,7 +192,9 @@ ThreadIdle:
         Dim Result As Boolean = False
         ' The disconnect happens only after the loop ends, so no reader call from this thread can
         ' follow it.
-        mS002.Disconnect()
+        SyncLock mReaderLock
+            mS002.Disconnect()
+        End SyncLock
 
         RaiseEvent StatusChange(Me, ReaderTask.Stopped)
 
@@ -270,8 +277,10 @@ ThreadIdle:
         Dim LastUIDS(7) As Boolean
 
         ' 38400 baud matches the default in DetectReader.
-        mS002.Connect(mComPort, 38400)
-        Result = mS002.UpdateReaderInfo
+        SyncLock mReaderLock
+            mS002.Connect(mComPort, 38400)
+            Result = mS002.UpdateReaderInfo
+        End SyncLock
 
         'Check to see if we have a comm line up and a power supply online.
 
@@ -279,11 +288,15 @@ ThreadIdle:
             RaiseEvent ReaderInformationChange(Me, mS002.FirmWareVersion)
 
             'Setup the reader to read I-Code SLI
-            Result = mS002.TurnRFOn(False)
+            SyncLock mReaderLock
+                Result = mS002.TurnRFOn(False)
+            End SyncLock
         End If
         ' Each setup step runs only if the one before succeeded. mIsConnected becomes True only
         ' when the info read, RF on and tag type all succeed.
-        If Result Then Result = mS002.SetTagType(TagType.ISO15693)
+        SyncLock mReaderLock
+            If Result Then Result = mS002.SetTagType(TagType.ISO15693)
+        End SyncLock
         If Result Then
             mIsConnected = True
             RaiseEvent StatusChange(Me, ReaderTask.Idle)
@@ -322,7 +335,11 @@ ThreadIdle:
         Dim TagReport As New List(Of ISOTagReport)
         Dim tagID_U64 As UInt64
         Try
-            If Not mS002.ISOInventory(TagList) Then
+            Dim bInventoryResult As Boolean
+            SyncLock mReaderLock
+                bInventoryResult = mS002.ISOInventory(TagList)
+            End SyncLock
+            If Not bInventoryResult Then
                 If mS002.LastStatusCode <> 0 Then
                     RaiseEvent StatusChange(Me, ReaderTask.Errored)
                     mIsConnected = False
@@ -384,6 +401,7 @@ ThreadIdle:
         Try
             Dim TryCount As Int16 = 0
             Dim BlockNumberRead As Integer = 0
+            SyncLock mReaderLock
             Do
                 ' TryCount is reset after each successful block, so every block gets its own 5
                 ' attempts.
@@ -421,6 +439,7 @@ ThreadIdle:
 
                 BlockNumberRead += 1
             Loop While (BlockNumberRead <= 27)
+            End SyncLock
 
             If (Not (UserMemory Is Nothing) And (Not bCRCError)) Then
                 bResult = UserMemory
@@ -431,7 +450,11 @@ ThreadIdle:
     End Function
 
     Private Sub UpdateReaderInformationThreadEntry()
-        If Not mS002.UpdateReaderInfo Then
+        Dim bInfoResult As Boolean
+        SyncLock mReaderLock
+            bInfoResult = mS002.UpdateReaderInfo
+        End SyncLock
+        If Not bInfoResult Then
             RaiseEvent StatusChange(Me, ReaderTask.Errored)
             mIsConnected = False
         Else
@@ -487,6 +510,7 @@ ThreadIdle:
 
        
         PageCount = 0
+        SyncLock mReaderLock
 
             For Index As Integer = 0 To 27
                 For ByteN As Integer = 0 To 3
@@ -529,6 +553,7 @@ ThreadIdle:
 
 
             Next
+        End SyncLock
 
 
         Return Result

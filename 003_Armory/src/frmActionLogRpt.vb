@@ -7,7 +7,7 @@ Public Class frmActionLogRpt
 
     Private Sub btnActionLogByDate_Click(sender As Object, e As EventArgs) Handles btnActionLogByDate.Click
         Try
-            Dim rptAL As New rptActionLog
+            Using rptAL As New rptActionLog
             ' Passing the date through its short string form drops the time of day. Picking 3/14
             ' 10:30 gives StartDate 3/14 00:00 and EndDate 3/15 00:00, the one-day window handed
             ' to FillByDate.
@@ -23,6 +23,8 @@ Public Class frmActionLogRpt
             ' Without its adapter the preview keeps these rows instead of refilling all dates.
             rptAL.DataAdapter = Nothing
             rptAL.ShowPreviewDialog()
+            rptAL.ActionLogAdapter2.Dispose()
+            End Using
 
         Catch ex As Exception
             MsgBox("Error in Action Log by Date: " & Utilities.getFullErrorMessage(ex))
@@ -33,9 +35,11 @@ Public Class frmActionLogRpt
     Private Sub btnActionLogRptAllDates_Click(sender As Object, e As EventArgs) Handles btnActionLogRptAllDates.Click
         Try
 
-            Dim RPT As New rptActionLog
+            Using RPT As New rptActionLog
             RPT.ActionLogAdapter2.Connection.ConnectionString = My.Settings.SQLConnectionString
             RPT.ShowPreviewDialog()
+            RPT.ActionLogAdapter2.Dispose()
+            End Using
 
         Catch ex As Exception
             MsgBox("Error in Action Log All Dates" & Utilities.getFullErrorMessage(ex))

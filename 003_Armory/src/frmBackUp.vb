@@ -52,9 +52,9 @@ Public Class frmBackUp
                 End If
                 SysMgr.DBMgr.BackUpDatabase(BackUpTo & DBFileName)
                 If File.Exists(BackUpTo & DBFileName) Then
-                    ' Success means the file exists and was created today. If the file is missing,
+                    ' Success means the file exists and was written today. If the file is missing,
                     ' the status stays at "Beginning Database BackUp".
-                    If File.GetCreationTime(BackUpTo & DBFileName).Date.ToShortDateString = Now.ToShortDateString Then
+                    If File.GetLastWriteTime(BackUpTo & DBFileName).Date.ToShortDateString = Now.ToShortDateString Then
                         lblStatus.Text = "Database Backup Successful"
                         ' Lets the success text paint before it is replaced.
                         Application.DoEvents()

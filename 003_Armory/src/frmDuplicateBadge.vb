@@ -19,6 +19,7 @@ Public Class frmDuplicateBadge
 
     Dim LastTagID As String
     Dim LastTagUint As ULong
+    Dim HandlingTag As Boolean = False
 
     Dim EditOnly As Boolean
 
@@ -46,8 +47,8 @@ Public Class frmDuplicateBadge
 
 
     ''' <summary>
-    ''' A Nothing list leaves the view empty. Exceptions are swallowed, so the view may be only
-    ''' partly filled.
+    ''' A Nothing list leaves the view empty. Exceptions are shown to the user, and the view may be
+    ''' only partly filled.
     ''' </summary>
     Private Sub LoadOfficers()
         Try
@@ -63,6 +64,7 @@ Public Class frmDuplicateBadge
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -122,7 +124,7 @@ Public Class frmDuplicateBadge
 
                 Case Is = SystemManager.ReaderType.S002
                     ' If no COM port is configured, Com3 is used.
-                    If My.Settings.S002ComPort IsNot Nothing Then
+                    If Not String.IsNullOrEmpty(My.Settings.S002ComPort) Then
                         mS002Ctrl = New S002Controller(My.Settings.S002ComPort)
                         AddHandler mS002Ctrl.StatusChange, AddressOf Me.mS002ctrl_StatusChange
                     Else
@@ -335,6 +337,8 @@ Public Class frmDuplicateBadge
     End Sub
 
     Private Sub HandleTagRead(ByVal TagID As ULong, Optional ByVal UserMem() As Byte = Nothing)
+        If HandlingTag Then Exit Sub
+        HandlingTag = True
         Try
             Dim strTagID As String = ""
             Dim PersonInTag As EmployeeRecord = Nothing
@@ -368,8 +372,8 @@ Public Class frmDuplicateBadge
                     lblStatusMessage.Text = "Found Tag"
                     ' Reading stops here so that no further tag events are queued while the
                     ' message boxes below are open. A modal box still processes posted messages,
-                    ' so a queued BeginInvoke could run HandleTagRead again in the middle of this
-                    ' one.
+                    ' so a read that was already queued is ignored while this one is being
+                    ' handled.
                     DisableRFIDReader()
                     '*************** ACTION:  Verify the ID is a valid ID ********
                     'First check if tag is already being used
@@ -404,7 +408,13 @@ Public Class frmDuplicateBadge
                         End If
                         lblInstructions.Text = "Upating Database with new employee information"
                         'Perform the Updates
-                        If SysMgr.DBMgr.UpdateEmployee(Me.CurrentEmployee) Then
+                        Dim Updated As Boolean = False
+                        Try
+                            Updated = SysMgr.DBMgr.UpdateEmployee(Me.CurrentEmployee)
+                        Finally
+                            If Not Updated Then Me.CurrentEmployee.TagID = OldTagID
+                        End Try
+                        If Updated Then
                             lblInstructions.Text = "Updating existing employee data"
                             ' TagString is read after the update, so it is built from the record
                             ' that already holds the new TagID.
@@ -440,6 +450,7 @@ Public Class frmDuplicateBadge
             ' This runs on every path, including the early exits and exceptions. EnableRFIDReader
             ' only turns scanning on when it is off, so the calls on earlier paths don't repeat
             ' the change.
+            HandlingTag = False
             EnableRFIDReader()
         End Try
     End Sub
@@ -489,14 +500,14 @@ Public Class frmDuplicateBadge
             mL400Ctrl.AutoScanning = False
             L400WasScanning = mL400Ctrl.L400Comm.ReadIsReading(L400WasScanning) 'Stop scanning if we are
             If L400WasScanning Then mL400Ctrl.L400Comm.ReadStop() 'Turn off ReadAuto
-            L400IsOn = mL400Ctrl.L400Comm.RFIsOn(L400IsOn)
+            mL400Ctrl.L400Comm.RFIsOn(L400IsOn)
             If L400IsOn Then L400IsOn = mL400Ctrl.L400Comm.TurnRFOff() 'Turn off RF
             If ISO15693 Then
                 mL400Ctrl.L400Comm.TagSetParam(TagType.ISO15693, 10, 1) 'Set Word address for next operation
             Else
                 mL400Ctrl.L400Comm.TagSetParam(TagType.ISO15693, 10, 0) 'Set Word address for next operation
             End If
-            L400IsOn = mL400Ctrl.L400Comm.RFIsOn(L400IsOn)
+            mL400Ctrl.L400Comm.RFIsOn(L400IsOn)
             If Not L400IsOn Then L400IsOn = mL400Ctrl.L400Comm.TurnRFOn 'Turn on RF
             blnRetVal = mL400Ctrl.WriteTag(btaValue, mTagID)
         Else

@@ -15,7 +15,7 @@ Public Class frmEmployeeQualDates
                 ' title in any letter case.
                 dtpExpiration.Value = Now.AddMonths(36)
             Else
-                dtpExpiration.Value = dtpExpiration.Value.AddYears(4)
+                dtpExpiration.Value = dtpQualDate.Value.AddYears(4)
             End If
             lblQualDescription.Text = EmpQual.QualDescription
             UserQual = EmpQual
@@ -53,7 +53,7 @@ Public Class frmEmployeeQualDates
     End Sub
 
     Private Sub dtpQualDate_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtpQualDate.ValueChanged
-        dtpExpiration.Value = dtpExpiration.Value.AddYears(4)
+        dtpExpiration.Value = dtpQualDate.Value.AddYears(4)
 
     End Sub
 

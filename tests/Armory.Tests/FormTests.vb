@@ -224,4 +224,20 @@ Public Class FormTests
         Assert.False(SysMgr.SaveEmployee(New EmployeeRecord With {.FirstName = "Cy", .TagID = Badge2}, ""))
         Assert.Equal(2, CInt(DBM.DA.ExecuteScalar("Select Count(*) From Employees")))
     End Sub
+
+    ''' <summary>
+    ''' The dates screen that Edit Employee opens for a checked qualification: it expires four years
+    ''' after the date qualified, today by default.
+    ''' </summary>
+    <Fact>
+    Public Sub QualificationDates_ExpireFourYearsAfterTheDateQualified()
+        Using QD As New frmEmployeeQualDates(New UserQualification(1) With {.QualDescription = "Rifle Range"})
+            QD.Show()
+            Assert.Equal(Today.AddYears(4), QD.dtpExpiration.Value.Date)
+            QD.dtpQualDate.Value = #1/1/2024#
+            QD.dtpQualDate.Value = #3/1/2024#
+            QD.btnDone.PerformClick()
+            Assert.Equal((#3/1/2024#, #3/1/2028#), (QD.UserQual.DateQualified.Date, QD.UserQual.ExpirationDate.Date))
+        End Using
+    End Sub
 End Class

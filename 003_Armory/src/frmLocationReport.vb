@@ -24,7 +24,7 @@ Public Class frmLocationReport
             Next
             ' Setting the index raises SelectedIndexChanged, so the first location's report is
             ' shown as soon as the form opens.
-            If L.Count > 0 Then Me.cboLocations.SelectedIndex = 0
+            If Me.cboLocations.Items.Count > 0 Then Me.cboLocations.SelectedIndex = 0
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

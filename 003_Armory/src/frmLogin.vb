@@ -4,6 +4,7 @@ Public Class frmLogin
     Private UserSec As UserSecurity
     Private U As User
     Private Attempts As Integer
+    Private FailedUserID As String
 
     ''' <summary>
     ''' The same UserSecurity instance is used for signing in, changing passwords and locking
@@ -58,11 +59,11 @@ Public Class frmLogin
                     If PassWord = NewPW Then
                         If UserSec.ChangePassWord(U, PassWord) Then
                             Me.txtPassWord.Text = PassWord
-                            LogIn()
+                            Return LogIn()
                         End If
                     Else
                         MsgBox("Your passwords don't match")
-                        LogIn()
+                        Return LogIn()
                     End If
                 End If
                 ' U is returned only when it is marked as logged in. Otherwise the status text is
@@ -85,10 +86,10 @@ Public Class frmLogin
         Try
 
             ' This check runs before any sign-in. After three failed tries, the next click locks
-            ' the account named in the user box and closes the form.
+            ' the account whose sign-in failed and closes the form.
             If Attempts > 2 Then
-                UserSec.LockAccount(Me.txtUserID.Text)
-                MsgBox("Account " & Me.txtUserID.Text & " has been locked after 3 unsuccessful attempts")
+                UserSec.LockAccount(FailedUserID)
+                MsgBox("Account " & FailedUserID & " has been locked after 3 unsuccessful attempts")
                 Me.DialogResult = Windows.Forms.DialogResult.Cancel
                 Me.Close()
             Else
@@ -101,6 +102,8 @@ Public Class frmLogin
                     Me.Close()
                 Else
                     ' Nothing back from LogIn counts as a failed try, and the form stays open.
+                    If Me.txtUserID.Text <> FailedUserID Then Attempts = 0
+                    FailedUserID = Me.txtUserID.Text
                     Attempts += 1
                 End If
             End If

@@ -130,8 +130,8 @@ Public Class DataTests
     End Sub
 
     ''' <summary>
-    ''' frmLogin locks the account named in the user box on the try after three failures; the right
-    ''' password no longer signs in.
+    ''' frmLogin locks the account that failed three times on the next try; the right password no
+    ''' longer signs in.
     ''' </summary>
     <Fact>
     Public Sub SignIn_LockAfterThreeFailures_RefusesTheRightPassword()
@@ -146,6 +146,30 @@ Public Class DataTests
         Assert.Null(UserSec.LogIn("jdoe", "secret"))
         Assert.Null(UserSec.CurrentUser)
         Assert.Contains("locked", UserSec.Status)
+    End Sub
+
+    ''' <summary>
+    ''' The sign-in screen counts failures for the name that failed: after three as one user, the next
+    ''' try locks that account, not another name typed in the box then.
+    ''' </summary>
+    <Fact>
+    Public Sub SignInScreen_LocksTheAccountThatFailed_NotTheNameTypedAfter()
+        NewMobileDB()
+        Dim UserSec As New UserSecurity(CeConnectionString, DataAccess.enumDBType.SQLCompact)
+        Assert.True(UserSec.SaveUser(New User("jdoe", "secret")))
+        Assert.True(UserSec.SaveUser(New User("asmith", "other")))
+        Using Login As New frmLogin(UserSec)
+            Login.Show()
+            Login.txtUserID.Text = "jdoe"
+            For Attempt As Integer = 1 To 3
+                Login.txtPassWord.Text = "guess" & Attempt
+                Assert.Equal(1, AnsweringDialogs(AddressOf Login.btnLogin.PerformClick))
+            Next
+            Login.txtUserID.Text = "asmith"
+            Assert.Equal(1, AnsweringDialogs(AddressOf Login.btnLogin.PerformClick))
+        End Using
+        Assert.Null(UserSec.LogIn("jdoe", "secret"))
+        Assert.True(UserSec.LogIn("asmith", "other").LoggedIn)
     End Sub
 
     ''' <summary>

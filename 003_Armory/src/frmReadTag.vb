@@ -44,6 +44,7 @@ Public Class frmReadTag
         If Not booIsClosing Then
             booIsClosing = True
             ' Auto scanning is stopped before the RF is turned off and the controller shut down.
+            If mL400Ctrl IsNot Nothing OrElse mS002Ctrl IsNot Nothing Then
             DisableRFIDReader()
             Select Case Globals.SysMgr.Reader_Type
                 Case SystemManager.ReaderType.L400
@@ -61,9 +62,11 @@ Public Class frmReadTag
                     'Shutdown the RFID system that we started 
 
                     mS002Ctrl.S002Comm.TurnRFOff()
+                    RemoveHandler mS002Ctrl.StatusChange, AddressOf mS002ctrl_StatusChange
                     mS002Ctrl.ShutdownWithWait(250)
 
             End Select
+            End If
             ' SysMgr is global and outlives this form, so its handlers must be removed here.
             ' Otherwise later tag events would call into a closed form.
             RemoveHandler Globals.SysMgr.TagRead, AddressOf sysmgr_HandleTagRead
@@ -161,7 +164,7 @@ Public Class frmReadTag
 
                     ' Only a Nothing setting falls back to "Com3". Any other value is passed to
                     ' the controller as given.
-                    If My.Settings.S002ComPort IsNot Nothing Then
+                    If Not String.IsNullOrEmpty(My.Settings.S002ComPort) Then
                         mS002Ctrl = New S002Controller(My.Settings.S002ComPort)
                         AddHandler mS002Ctrl.StatusChange, AddressOf mS002ctrl_StatusChange
                     Else
@@ -398,16 +401,15 @@ Public Class frmReadTag
     'Before we close the form we will need to shutdown the AutoScan Mode
     Private Sub DisableRFIDReader()
 
-        If (Globals.SysMgr.Reader_Type = SystemManager.ReaderType.L400) Then
-            mL400Ctrl.AutoScanning = False
-            ' Lets queued status callbacks run after auto scanning is turned off.
-            My.Application.DoEvents()
-        Else
-            mS002Ctrl.AutoScanning = False
-            My.Application.DoEvents()
-        End If
         Try
-
+            If (Globals.SysMgr.Reader_Type = SystemManager.ReaderType.L400) Then
+                mL400Ctrl.AutoScanning = False
+                ' Lets queued status callbacks run after auto scanning is turned off.
+                My.Application.DoEvents()
+            Else
+                mS002Ctrl.AutoScanning = False
+                My.Application.DoEvents()
+            End If
         Catch ex As Exception
             MsgBox(Utilities.getFullErrorMessage(ex))
         End Try
@@ -509,7 +511,7 @@ Public Class frmReadTag
             End If
 
             'Wait until the RFID scanning is complete before trying to reenable it.
-            While RFIDReaderState <> ReaderState.Idle
+            While RFIDReaderState <> ReaderState.Idle AndAlso RFIDReaderState <> ReaderState.Errored AndAlso RFIDReaderState <> ReaderState.Stopped
 
                 ' This loop ends only when a status event sets RFIDReaderState to Idle. Those
                 ' events reach the form through BeginInvoke, so DoEvents is what lets them run;
@@ -520,7 +522,11 @@ Public Class frmReadTag
 
 
             Dim b() As Byte = RenleTro.Utility.Misc.HexStringToByteArray(sTagID)
-            Memdata = mL400Ctrl.GetTagUserMemory(b)
+            If mL400Ctrl IsNot Nothing Then
+                Memdata = mL400Ctrl.GetTagUserMemory(b)
+            Else
+                Memdata = TagMem
+            End If
             If Not Memdata Is Nothing Then
                 TagData = Encoding.GetString(Memdata)
             End If
@@ -610,7 +616,7 @@ Public Class frmReadTag
             rtbTag.Text = tagOutput
             ' Both boxes are filled only at the end. If an exception occurs, they stay blank from
             ' the reset above and the error goes to the log.
-            rtbDB.Text = buff
+            rtbDB.Text = buff & errMsg
 
         Catch ex As Exception
             AppLogger.LogMsgUncond(LogLevel.CriticalError, "Error in HandleTagRead {0}", ex.Message)

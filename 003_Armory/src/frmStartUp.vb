@@ -86,6 +86,9 @@ Public Class frmStartUp
                         Else
                             UserSec = New UserSecurity(My.Settings.SQLConnectionString, NapexCommon.DataAccess.enumDBType.MSSQL)
                         End If
+                        Using newLogin As New frmLogin(UserSec)
+                            newLogin.ShowDialog()
+                        End Using
                     End If
                     SysMgr = New SystemManager
                 End If
@@ -108,8 +111,9 @@ Public Class frmStartUp
 
     Private Sub btnReports_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReports.Click
         Try
-            Dim r As New frmDXReports
-            r.ShowDialog()
+            Using r As New frmDXReports
+                r.ShowDialog()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -332,7 +336,7 @@ Public Class frmStartUp
         ' final message reflects both the push and the pull.
         HandHeldUpdateOK = True
         ' Only administrators may push lists to the handheld or pull its files.
-        If UserSec.CurrentUser.IsAdmin Then
+        If UserSec.CurrentUser IsNot Nothing AndAlso UserSec.CurrentUser.IsAdmin Then
             Me.SynchHandheld_New()
             ' The pull runs even when the push failed. HHDEV is created only in SynchHandheld_New;
             ' if that exited before creating it on the first sync, UpdateFromHandheld throws on
@@ -380,7 +384,9 @@ Public Class frmStartUp
 
             ' HHDEV is kept in a field because UpdateFromHandheld, ListHHFiles, CopyFileToDesktop
             ' and DeleteFileFromHandHeld reuse this connection.
-            HHDEV = New OpenNETCF.Desktop.Communication.RAPI
+            If HHDEV Is Nothing Then
+                HHDEV = New OpenNETCF.Desktop.Communication.RAPI
+            End If
 
             If HHDEV.DevicePresent Then
                 If Not HHDEV.Connected Then
@@ -918,7 +924,7 @@ Public Class frmStartUp
                 If SysMgr.DBMgr.UpdateAsset(AssetUpdate) Then
                     AssetUpdateRecordCount += 1
                 Else
-                    AssetUpdateRecordsProcessed = "Error updating asset " & AssetUpdate.AssetID.ToString & vbCrLf
+                    AssetUpdateRecordsProcessed &= "Error updating asset " & AssetUpdate.AssetID.ToString & vbCrLf
                 End If
             Next
             AssetUpdateRecordsProcessed = AssetUpdateRecordCount.ToString & " Assets updated" & vbCrLf & AssetUpdateRecordsProcessed
@@ -969,19 +975,22 @@ Public Class frmStartUp
     End Sub
 
     Private Sub llCurrentInventory_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llCurrentInventory.LinkClicked
-        Dim frm As New frmInventorySummary
-        frm.ShowDialog()
+        Using frm As New frmInventorySummary
+            frm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        Dim frm As New frmAssetReport
-        frm.ShowDialog()
+        Using frm As New frmAssetReport
+            frm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub llDuplicateBadge_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llDuplicateBadge.LinkClicked
-        If UserSec.CurrentUser.IsAdmin Then
-            Dim frm As New frmDuplicateBadge
-            frm.ShowDialog()
+        If UserSec.CurrentUser IsNot Nothing AndAlso UserSec.CurrentUser.IsAdmin Then
+            Using frm As New frmDuplicateBadge
+                frm.ShowDialog()
+            End Using
         Else
             MsgBox("You must be an administrator to create a duplicate badge")
         End If
@@ -989,8 +998,9 @@ Public Class frmStartUp
     End Sub
 
     Private Sub llLocationReport_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llLocationReport.LinkClicked
-        Dim frm As New frmLocationReport
-        frm.ShowDialog()
+        Using frm As New frmLocationReport
+            frm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub btnSyncRemoteData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSyncRemoteData.Click

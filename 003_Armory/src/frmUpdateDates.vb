@@ -125,6 +125,9 @@ Public Class frmUpdateDates
             ' other fails.
             If CreateInsertInspectionLog("MONTHLY") Then btnInspectionDte1.Enabled = False
             If Not SysMgr.DBMgr.UpdateAsset(CurrentAss) Then
+                CurrentAss.InspectionDate1 = InspectionDate1Old
+                dtpInspectionDte1.Value = InspectionDate1Old
+                btnInspectionDte1.Enabled = True
                 MsgBox("The Monthly Inspection Date was not updated properly")
                 Exit Sub
             Else
@@ -148,6 +151,9 @@ Public Class frmUpdateDates
             If CreateInsertInspectionLog("QUARTERLY") Then btnInspectionDte2.Enabled = False
 
             If Not SysMgr.DBMgr.UpdateAsset(CurrentAss) Then
+                CurrentAss.InspectionDate2 = InspectionDate2Old
+                dtpInspectionDte2.Value = InspectionDate2Old
+                btnInspectionDte2.Enabled = True
                 MsgBox("Quarterly Inspection Date was not updated")
                 Exit Sub
             Else : LoadAssets()
@@ -180,6 +186,12 @@ Public Class frmUpdateDates
             If CreateInsertInspectionLog("QUARTERLY") Then btnInspectionDte2.Enabled = False
             If CreateInsertInspectionLog("SEMIANNUAL") Then btnInspectionDte3.Enabled = False
             If Not SysMgr.DBMgr.UpdateAsset(CurrentAss) Then
+                CurrentAss.InspectionDate2 = InspectionDate2Old
+                CurrentAss.InspectionDate3 = InspectionDate3Old
+                dtpInspectionDte2.Value = InspectionDate2Old
+                dtpInspectionDte3.Value = InspectionDate3Old
+                btnInspectionDte2.Enabled = True
+                btnInspectionDte3.Enabled = True
                 MsgBox("Quarterly & Semi-Annual Inspection Date was not updated")
                 Exit Sub
             Else

@@ -87,7 +87,7 @@ Public Class frmCheckInOut
 
                 Case SystemManager.ReaderType.S002
                     ' With no S002ComPort setting, "Com3" is used.
-                    If My.Settings.S002ComPort IsNot Nothing Then
+                    If Not String.IsNullOrEmpty(My.Settings.S002ComPort) Then
                         mS002Ctrl = New S002Controller(My.Settings.S002ComPort)
                         AddHandler mS002Ctrl.StatusChange, AddressOf mS002ctrl_StatusChange
                     Else

@@ -228,7 +228,7 @@ Public Class frmEditAsset
                     '
                     '   Configure the S002 RFID reader
                     '
-                    If My.Settings.S002ComPort IsNot Nothing Then
+                    If Not String.IsNullOrEmpty(My.Settings.S002ComPort) Then
                         mS002Ctrl = New S002Controller(My.Settings.S002ComPort)
                         AddHandler mS002Ctrl.StatusChange, AddressOf mS002ctrl_StatusChange
                     Else

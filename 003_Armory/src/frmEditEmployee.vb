@@ -190,7 +190,7 @@ Public Class frmEditEmployee
                 Case SystemManager.ReaderType.S002
 
                     ' When no COM port is configured, "Com3" is used.
-                    If My.Settings.S002ComPort IsNot Nothing Then
+                    If Not String.IsNullOrEmpty(My.Settings.S002ComPort) Then
                         mS002Ctrl = New S002Controller(My.Settings.S002ComPort)
 
                         AddHandler mS002Ctrl.StatusChange, AddressOf mS002ctrl_StatusChange

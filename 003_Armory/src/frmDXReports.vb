@@ -17,6 +17,8 @@ Public Class frmDXReports
             ' document is when the adapter queries the database.
             frmAllAssets.AssetsAdapter1.Connection.ConnectionString = My.Settings.SQLConnectionString
             frmAllAssets.ShowPreviewDialog()
+            frmAllAssets.AssetsAdapter1.Dispose()
+            frmAllAssets.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -45,6 +47,8 @@ Public Class frmDXReports
             ' Set before the preview for the same reason as in the All Assets handler.
             frmAllEmployees.EmployeesAdapter1.Connection.ConnectionString = My.Settings.SQLConnectionString
             frmAllEmployees.ShowPreviewDialog()
+            frmAllEmployees.EmployeesAdapter1.Dispose()
+            frmAllEmployees.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -57,6 +61,8 @@ Public Class frmDXReports
             frmCheckedInAssets = New Armory.rptCheckedInAssets
             frmCheckedInAssets.AssetsAdapter1.Connection.ConnectionString = My.Settings.SQLConnectionString
             frmCheckedInAssets.ShowPreviewDialog()
+            frmCheckedInAssets.AssetsAdapter1.Dispose()
+            frmCheckedInAssets.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -68,6 +74,8 @@ Public Class frmDXReports
             frmCheckedOutAssets = New Armory.rptCheckedOutAssets
             frmCheckedOutAssets.AssetsAdapterCO.Connection.ConnectionString = My.Settings.SQLConnectionString
             frmCheckedOutAssets.ShowPreviewDialog()
+            frmCheckedOutAssets.AssetsAdapterCO.Dispose()
+            frmCheckedOutAssets.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -84,6 +92,8 @@ Public Class frmDXReports
             ta.Connection.ConnectionString = My.Settings.SQLConnectionString
             rptInspLog.DataAdapter = ta
             rptInspLog.ShowPreviewDialog()
+            ta.Dispose()
+            rptInspLog.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -104,6 +114,8 @@ Public Class frmDXReports
             rptInspLog.DataAdapter = ta
 
             rptInspLog.ShowPreviewDialog()
+            ta.Dispose()
+            rptInspLog.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message)

@@ -3,22 +3,18 @@ Imports Armory.ActionLogTableAdapters
 
 Public Class frmDXReports
 
-    ''' <summary>
-    ''' Handles the All Assets button despite its name; the Qrtrly-Semi Inspection button (Button1)
-    ''' is handled by Button1_Click_1.
-    ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAllAssets.Click
+    Private Sub btnAllAssets_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAllAssets.Click
         ' Any failure, such as an unreachable database, is shown in a message box and this menu
         ' stays open.
         Try
-            Dim frmAllAssets As rptAssets
-            frmAllAssets = New Armory.rptAssets
+            Dim rptAllAssets As rptAssets
+            rptAllAssets = New Armory.rptAssets
             ' The connection string must be set before the preview, because building the preview
             ' document is when the adapter queries the database.
-            frmAllAssets.AssetsAdapter1.Connection.ConnectionString = My.Settings.SQLConnectionString
-            frmAllAssets.ShowPreviewDialog()
-            frmAllAssets.AssetsAdapter1.Dispose()
-            frmAllAssets.Dispose()
+            rptAllAssets.AssetsAdapter1.Connection.ConnectionString = My.Settings.SQLConnectionString
+            rptAllAssets.ShowPreviewDialog()
+            rptAllAssets.AssetsAdapter1.Dispose()
+            rptAllAssets.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -42,13 +38,13 @@ Public Class frmDXReports
 
     Private Sub btnAllEmployees_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAllEmployees.Click
         Try
-            Dim frmAllEmployees As rptEmployees
-            frmAllEmployees = New Armory.rptEmployees
+            Dim rptAllEmployees As rptEmployees
+            rptAllEmployees = New Armory.rptEmployees
             ' Set before the preview for the same reason as in the All Assets handler.
-            frmAllEmployees.EmployeesAdapter1.Connection.ConnectionString = My.Settings.SQLConnectionString
-            frmAllEmployees.ShowPreviewDialog()
-            frmAllEmployees.EmployeesAdapter1.Dispose()
-            frmAllEmployees.Dispose()
+            rptAllEmployees.EmployeesAdapter1.Connection.ConnectionString = My.Settings.SQLConnectionString
+            rptAllEmployees.ShowPreviewDialog()
+            rptAllEmployees.EmployeesAdapter1.Dispose()
+            rptAllEmployees.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -57,12 +53,12 @@ Public Class frmDXReports
 
     Private Sub btnCheckedInAssets_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCheckedInAssets.Click
         Try
-            Dim frmCheckedInAssets As rptCheckedInAssets
-            frmCheckedInAssets = New Armory.rptCheckedInAssets
-            frmCheckedInAssets.AssetsAdapter1.Connection.ConnectionString = My.Settings.SQLConnectionString
-            frmCheckedInAssets.ShowPreviewDialog()
-            frmCheckedInAssets.AssetsAdapter1.Dispose()
-            frmCheckedInAssets.Dispose()
+            Dim rptCheckedIn As rptCheckedInAssets
+            rptCheckedIn = New Armory.rptCheckedInAssets
+            rptCheckedIn.AssetsAdapter1.Connection.ConnectionString = My.Settings.SQLConnectionString
+            rptCheckedIn.ShowPreviewDialog()
+            rptCheckedIn.AssetsAdapter1.Dispose()
+            rptCheckedIn.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -70,12 +66,12 @@ Public Class frmDXReports
 
     Private Sub btnCheckedOutAssets_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCheckedOutAssets.Click
         Try
-            Dim frmCheckedOutAssets As rptCheckedOutAssets
-            frmCheckedOutAssets = New Armory.rptCheckedOutAssets
-            frmCheckedOutAssets.AssetsAdapterCO.Connection.ConnectionString = My.Settings.SQLConnectionString
-            frmCheckedOutAssets.ShowPreviewDialog()
-            frmCheckedOutAssets.AssetsAdapterCO.Dispose()
-            frmCheckedOutAssets.Dispose()
+            Dim rptCheckedOut As rptCheckedOutAssets
+            rptCheckedOut = New Armory.rptCheckedOutAssets
+            rptCheckedOut.AssetsAdapterCO.Connection.ConnectionString = My.Settings.SQLConnectionString
+            rptCheckedOut.ShowPreviewDialog()
+            rptCheckedOut.AssetsAdapterCO.Dispose()
+            rptCheckedOut.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -104,7 +100,7 @@ Public Class frmDXReports
     ''' Opens the quarterly/semi-annual inspection log preview, following the same steps as the
     ''' monthly one.
     ''' </summary>
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Try
             Dim rptInspLog As rptQtrSemAssetInspectionLog
 

@@ -402,43 +402,43 @@ ThreadIdle:
             Dim TryCount As Int16 = 0
             Dim BlockNumberRead As Integer = 0
             SyncLock mReaderLock
-            Do
-                ' TryCount is reset after each successful block, so every block gets its own 5
-                ' attempts.
-                Do While (TryCount < 5) And (Not bResultRead)
-                    bResultRead = S002Comm.ISOReadSingleBlock(CByte(BlockNumberRead), ULUserMemory, CByte(4))
+                Do
+                    ' TryCount is reset after each successful block, so every block gets its own 5
+                    ' attempts.
+                    Do While (TryCount < 5) And (Not bResultRead)
+                        bResultRead = S002Comm.ISOReadSingleBlock(CByte(BlockNumberRead), ULUserMemory, CByte(4))
 
-                    If bResultRead Then
-                        'Start with Result true the first pass
-                        'Next block number
-                        TryCount = 0
+                        If bResultRead Then
+                            'Start with Result true the first pass
+                            'Next block number
+                            TryCount = 0
+                            Exit Do
+                        Else
+                            'Error, retry reading this block
+                            TryCount += CType(1, Int16)
+                        End If
+                    Loop
+
+                    If Not bResultRead Then
+                        'Error reading user memory
+                        bCRCError = True
                         Exit Do
                     Else
-                        'Error, retry reading this block
-                        TryCount += CType(1, Int16)
+                        'Read successfully. Shift the data to the proper location. 
+                        bResultRead = False
+                        ' If a read reports success but returns no data, that block's 4 bytes stay
+                        ' zero.
+                        If Not (ULUserMemory Is Nothing) Then
+                            UserMemory(BlockNumberRead * 4) = ULUserMemory(0)
+                            UserMemory((BlockNumberRead * 4) + 1) = ULUserMemory(1)
+                            UserMemory((BlockNumberRead * 4) + 2) = ULUserMemory(2)
+                            UserMemory((BlockNumberRead * 4) + 3) = ULUserMemory(3)
+                            ULUserMemory = Nothing
+                        End If
                     End If
-                Loop
 
-                If Not bResultRead Then
-                    'Error reading user memory
-                    bCRCError = True
-                    Exit Do
-                Else
-                    'Read successfully. Shift the data to the proper location. 
-                    bResultRead = False
-                    ' If a read reports success but returns no data, that block's 4 bytes stay
-                    ' zero.
-                    If Not (ULUserMemory Is Nothing) Then
-                        UserMemory(BlockNumberRead * 4) = ULUserMemory(0)
-                        UserMemory((BlockNumberRead * 4) + 1) = ULUserMemory(1)
-                        UserMemory((BlockNumberRead * 4) + 2) = ULUserMemory(2)
-                        UserMemory((BlockNumberRead * 4) + 3) = ULUserMemory(3)
-                        ULUserMemory = Nothing
-                    End If
-                End If
-
-                BlockNumberRead += 1
-            Loop While (BlockNumberRead <= 27)
+                    BlockNumberRead += 1
+                Loop While (BlockNumberRead <= 27)
             End SyncLock
 
             If (Not (UserMemory Is Nothing) And (Not bCRCError)) Then

@@ -8,22 +8,22 @@ Public Class frmActionLogRpt
     Private Sub btnActionLogByDate_Click(sender As Object, e As EventArgs) Handles btnActionLogByDate.Click
         Try
             Using rptAL As New rptActionLog
-            ' Passing the date through its short string form drops the time of day. Picking 3/14
-            ' 10:30 gives StartDate 3/14 00:00 and EndDate 3/15 00:00, the one-day window handed
-            ' to FillByDate.
-            Dim StartDate As DateTime = CDate(dtpActionLog.Value.ToShortDateString)
+                ' Passing the date through its short string form drops the time of day. Picking 3/14
+                ' 10:30 gives StartDate 3/14 00:00 and EndDate 3/15 00:00, the one-day window handed
+                ' to FillByDate.
+                Dim StartDate As DateTime = CDate(dtpActionLog.Value.ToShortDateString)
 
-            Dim EndDate As DateTime = CDate(dtpActionLog.Value.ToShortDateString)
-            EndDate = CDate(EndDate.AddDays(1).ToShortDateString)
+                Dim EndDate As DateTime = CDate(dtpActionLog.Value.ToShortDateString)
+                EndDate = CDate(EndDate.AddDays(1).ToShortDateString)
 
-            ' The connection string has to be set before FillByDate runs, so the query goes to the
-            ' configured server.
-            rptAL.ActionLogAdapter2.Connection.ConnectionString = My.Settings.SQLConnectionString
-            rptAL.ActionLogAdapter2.FillByDate(rptAL.ActionLog1._ActionLog, StartDate, EndDate)
-            ' Without its adapter the preview keeps these rows instead of refilling all dates.
-            rptAL.DataAdapter = Nothing
-            rptAL.ShowPreviewDialog()
-            rptAL.ActionLogAdapter2.Dispose()
+                ' The connection string has to be set before FillByDate runs, so the query goes to the
+                ' configured server.
+                rptAL.ActionLogAdapter2.Connection.ConnectionString = My.Settings.SQLConnectionString
+                rptAL.ActionLogAdapter2.FillByDate(rptAL.ActionLog1._ActionLog, StartDate, EndDate)
+                ' Without its adapter the preview keeps these rows instead of refilling all dates.
+                rptAL.DataAdapter = Nothing
+                rptAL.ShowPreviewDialog()
+                rptAL.ActionLogAdapter2.Dispose()
             End Using
 
         Catch ex As Exception
@@ -36,9 +36,9 @@ Public Class frmActionLogRpt
         Try
 
             Using RPT As New rptActionLog
-            RPT.ActionLogAdapter2.Connection.ConnectionString = My.Settings.SQLConnectionString
-            RPT.ShowPreviewDialog()
-            RPT.ActionLogAdapter2.Dispose()
+                RPT.ActionLogAdapter2.Connection.ConnectionString = My.Settings.SQLConnectionString
+                RPT.ShowPreviewDialog()
+                RPT.ActionLogAdapter2.Dispose()
             End Using
 
         Catch ex As Exception

@@ -45,27 +45,27 @@ Public Class frmReadTag
             booIsClosing = True
             ' Auto scanning is stopped before the RF is turned off and the controller shut down.
             If mL400Ctrl IsNot Nothing OrElse mS002Ctrl IsNot Nothing Then
-            DisableRFIDReader()
-            Select Case Globals.SysMgr.Reader_Type
-                Case SystemManager.ReaderType.L400
-                    'Shutdown the RFID system that we started 
+                DisableRFIDReader()
+                Select Case Globals.SysMgr.Reader_Type
+                    Case SystemManager.ReaderType.L400
+                        'Shutdown the RFID system that we started 
 
-                    mL400Ctrl.L400Comm.TurnRFOff()
-                    ' The handler is removed before Shutdown, so status changes raised during
-                    ' shutdown do not reach this form.
-                    RemoveHandler mL400Ctrl.StatusChange, AddressOf mL400Ctrl_StatusChange
-                    mL400Ctrl.Shutdown()
-                    mL400Ctrl = Nothing
+                        mL400Ctrl.L400Comm.TurnRFOff()
+                        ' The handler is removed before Shutdown, so status changes raised during
+                        ' shutdown do not reach this form.
+                        RemoveHandler mL400Ctrl.StatusChange, AddressOf mL400Ctrl_StatusChange
+                        mL400Ctrl.Shutdown()
+                        mL400Ctrl = Nothing
 
 
-                Case SystemManager.ReaderType.S002
-                    'Shutdown the RFID system that we started 
+                    Case SystemManager.ReaderType.S002
+                        'Shutdown the RFID system that we started 
 
-                    mS002Ctrl.S002Comm.TurnRFOff()
-                    RemoveHandler mS002Ctrl.StatusChange, AddressOf mS002ctrl_StatusChange
-                    mS002Ctrl.ShutdownWithWait(250)
+                        mS002Ctrl.S002Comm.TurnRFOff()
+                        RemoveHandler mS002Ctrl.StatusChange, AddressOf mS002ctrl_StatusChange
+                        mS002Ctrl.ShutdownWithWait(250)
 
-            End Select
+                End Select
             End If
             ' SysMgr is global and outlives this form, so its handlers must be removed here.
             ' Otherwise later tag events would call into a closed form.

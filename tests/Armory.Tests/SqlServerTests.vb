@@ -142,6 +142,16 @@ Public Class SqlServerTests
             SigningIn(Sub() StartUp.btnWorkDisconnected.PerformClick())
             SigningIn(Sub() StartUp.btnWorkDisconnected.PerformClick())
             Assert.Equal("WORKING DISCONNECTED", StartUp.lblConnectionStatus.Text)
+            ' Setup accepted while the main database can't be reached signs in again on the mobile
+            ' file, so the administrator's buttons (Sync HandHeld) find who is signed in.
+            Dim MainDB As String = Global.Armory.My.Settings.SQLConnectionString
+            SigningIn(Sub() InDialog(Of frmSetup)(AddressOf StartUp.btnSetup.PerformClick, Function(s) True,
+                                                  Sub(s)
+                                                      s.txtDBServerName.Text = "127.0.0.1,1"
+                                                      s.btnOK.PerformClick()
+                                                  End Sub))
+            Assert.True(Globals.UserSec.CurrentUser.IsAdmin)
+            Global.Armory.My.Settings.SQLConnectionString = MainDB
         Finally
             StartUp.Close()
             Global.Armory.WORKING_DISCONNECTED = False

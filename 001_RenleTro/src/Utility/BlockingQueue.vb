@@ -256,21 +256,16 @@ Namespace Utility
         ''' <remarks>This overload is provided for when the default operation of waiting forever is not desired.</remarks>
         Public Function Dequeue(ByVal millisecondsTimeout As Integer) As T
             ' While queue is empty, wait for it to be signaled that
-            ' there is at least one item in the queue
-            While True
-                SyncLock mSyncRoot
-                    If mCount > 0 Then
-                        ' Get the object from the queue
-                        Return GetObject()
-                    End If
-                End SyncLock
+            ' there is at least one item in the queue. TryDequeue tests and takes under mSyncRoot.
+            Dim Item As T = Nothing
+            While Not TryDequeue(Item)
                 ' The queue is still empty when the time runs out. Dequeue() passes -1 and so
                 ' never reaches this.
                 If Not WaitOnManualResetEvent(mWaitDequeue, millisecondsTimeout) Then
                     Throw New TimeoutException
                 End If
             End While
-            Return Nothing
+            Return Item
         End Function
 
         ' Try methods
@@ -303,21 +298,14 @@ Namespace Utility
         ''' <remarks>This method will never block if the timeout is zero.</remarks>
         Public Function TryDequeue(ByRef Item As T, ByVal millisecondsTimeout As Integer) As Boolean
             ' While the queue is empty and the timeout has not yet passed, wait for it to be signaled that there is at least one item in the queue
-            While True
-                SyncLock mSyncRoot
-                    If mCount > 0 Then
-                        ' Dequeue the item from the queue
-                        Item = GetObject()
-                        Return True
-                    End If
-                End SyncLock
+            While Not TryDequeue(Item)
                 If Not WaitOnManualResetEvent(mWaitDequeue, millisecondsTimeout) Then
                     ' Same default value as the non-waiting TryDequeue when the wait times out.
                     Item = Nothing
                     Return False
                 End If
             End While
-            Return False
+            Return True
         End Function
 
 #End Region

@@ -108,7 +108,7 @@ Public Class DBManager
     ''' <summary>
     ''' Creates the SQL Server Compact file at My.Settings.SQLCEFileLocation, builds its tables from
     ''' the scripts in the resources, and fills it when CopyData is True. Returns True once all
-    ''' tables are created. A failed delete of the old file or any failing script gives False.
+    ''' tables are created. A failed sync or delete of the old file, or any failing script, gives False.
     ''' Problems during the copy are reported by PopulateCEDB and do not change the result.
     ''' </summary>
     Public Function CreateSQLCEDatabase(ByVal CreateNewDB As Boolean, ByVal CopyData As Boolean) As Boolean
@@ -122,16 +122,16 @@ Public Class DBManager
         If CreateNewDB Then
             Try
                 If File.Exists(My.Settings.SQLCEFileLocation) Then
-                    ' Untransferred rows are offered for sync before the old file goes. The file
-                    ' is deleted whatever the answer, so answering No discards those rows, as the
-                    ' message says.
+                    ' Untransferred rows are offered for sync before the old file goes. Unless the
+                    ' sync fails, the file is deleted whatever the answer, so answering No discards
+                    ' those rows, as the message says.
                     If MobileRecordsToTransfer() Then
                         If MsgBox("There are records to transfer back to the main database.  You must do that before creating the mobile database.  Would you like to transfer records? " + vbCrLf + "(If you choose no, the data will be lost)", MsgBoxStyle.YesNo, "Transfer?") = MsgBoxResult.Yes Then
-                            SyncMobileToMainDB()
+                            If Not SyncMobileToMainDB() Then Exit Function
                         End If
                     End If
-                    ' If the sync above throws, control jumps to the Catch below. The old file is
-                    ' then kept and the function returns False.
+                    ' If the sync above fails, or throws and control jumps to the Catch below, the
+                    ' old file is kept and the function returns False.
                     File.Delete(My.Settings.SQLCEFileLocation)
                 End If
 
@@ -234,7 +234,7 @@ Public Class DBManager
     ''' Copies rows read from the mobile file into the main database. Users, Assets and Employees
     ''' are looked up first and then updated or inserted; every other table is only inserted. A row
     ''' of those other tables sent twice is inserted twice, or fails on the server's own
-    ''' constraints.
+    ''' constraints. A row whose insert fails stays untransferred, and the result is then False.
     ''' </summary>
     Public Function InsertTableRowsToSqlServer(ByVal TableName As String, ByVal TableRows As DataRowCollection) As Boolean
         ' Insert dirty rows into main database, updating if necessary
@@ -242,6 +242,7 @@ Public Class DBManager
 
         Dim SQLStr As String = ""
         Dim ValuesStr As String = ""
+        Dim Failed As New List(Of Object)
         Dim DBMCE As New DBManager("Data Source=" + My.Settings.SQLCEFileLocation + ";", True)
         Dim DBM As New DBManager(My.Settings.SQLConnectionString)
 
@@ -289,6 +290,7 @@ Public Class DBManager
                             Catch ex As Exception
                                 Console.WriteLine(getFullErrorMessage(ex))
                                 Console.Write(SQLStr)
+                                Failed.Add(_dr("_ID"))
                             End Try
                         End If
                     Next
@@ -337,6 +339,7 @@ Public Class DBManager
                             Catch ex As Exception
                                 Console.WriteLine(getFullErrorMessage(ex))
                                 Console.Write(SQLStr)
+                                Failed.Add(_dr("_ID"))
                             End Try
                         End If
                     Next
@@ -382,6 +385,7 @@ Public Class DBManager
                             Catch ex As Exception
                                 Console.WriteLine(getFullErrorMessage(ex))
                                 Console.Write(SQLStr)
+                                Failed.Add(_dr("_ID"))
                             End Try
                         End If
                     Next
@@ -424,16 +428,20 @@ Public Class DBManager
                         Catch ex As Exception
                             Console.WriteLine(getFullErrorMessage(ex))
                             Console.Write(SQLStr)
+                            Failed.Add(_dr("_ID"))
                         End Try
 
                     Next
             End Select
-            ' Marks every row of the mobile table as transferred, not just the rows sent above. It
-            ' runs even when some inserts failed.
+            ' Marks every row of the mobile table as transferred, not just the rows sent above, then
+            ' puts back the rows whose insert failed, so the next sync sends them again.
             SQLStr = "Update " + TableName + " Set RowTransferred = 1"
             DBMCE.DA.ExecuteNonQuery(SQLStr)
+            For Each ID As Object In Failed
+                DBMCE.DA.ExecuteNonQuery("Update " + TableName + " Set RowTransferred = 0 Where _ID = @p0", ID)
+            Next
 
-            Return True
+            Return Failed.Count = 0
         Catch ex As Exception
             AppLogger.LogMsg(Logger.LogLevel.Error, getFullErrorMessage(ex))
             Throw New Exception("Error in " + New System.Diagnostics.StackFrame().GetMethod().Name + "().", ex)
@@ -542,6 +550,7 @@ Public Class DBManager
         Dim drs As DataRowCollection = Nothing
         Dim NumOfRecords As Integer = 0
         Dim _dt As String
+        Dim AllTransferred As Boolean = True
         Try
             ' Without the mobile file the sync stops after the message and returns False.
             If Not File.Exists(My.Settings.SQLCEFileLocation) Then
@@ -549,8 +558,8 @@ Public Class DBManager
                 Exit Function
             End If
 
-            ' Each table is handled on its own. An error in one table is swallowed and the
-            ' remaining tables are still processed.
+            ' Each table is handled on its own. An error in one table is logged, the remaining
+            ' tables are still processed, and the sync then reports that not all data went across.
             For Each _dt In DBTables
                 Try
                     If _dt.ToUpper = "ASSETS" Then
@@ -562,9 +571,11 @@ Public Class DBManager
                         ' NumOfRecords counts rows read from the mobile file, not rows the server
                         ' accepted. The closing message reports this count.
                         NumOfRecords += drs.Count
-                        InsertTableRowsToSqlServer(_dt, drs)
+                        If Not InsertTableRowsToSqlServer(_dt, drs) Then AllTransferred = False
                     End If
                 Catch ex As Exception
+                    AllTransferred = False
+                    AppLogger.LogMsg(Logger.LogLevel.Error, "Error transferring " + _dt + ":  " + getFullErrorMessage(ex))
                 End Try
             Next
 
@@ -614,6 +625,10 @@ Public Class DBManager
 
             End If
 
+            If Not AllTransferred Then
+                MsgBox("Some data collected while working disconnected could not be transferred to the main database.  It will be sent again at the next sync.")
+                Return False
+            End If
             MsgBox("All data collected while working disconnected has been transferred to the main database.  " + NumOfRecords.ToString + " records updated.")
             Return True
         Catch ex As Exception

@@ -69,8 +69,9 @@ Public Class DBManager
             ' full file path as seen by the SQL Server machine, since BACKUP DATABASE writes the
             ' file there.
             SQlStr = "BackUp Database " + My.Settings.DBName + " To disk = '" + EscapeSqlValue(BackUpDir) + "'"
+            ' BACKUP changes no rows, so success reports -1; a failed backup throws.
             NumOfRecords = DA.ExecuteNonQuery(SQlStr)
-            Return NumOfRecords = 1
+            Return NumOfRecords = -1
         Catch ex As Exception
             Logger.LogMsg(Logger.LogLevel.Critical, "Globals: Exception in DBManager.gethistory: {0}", ex.Message)
             Throw New Exception("Error in " + New System.Diagnostics.StackFrame().GetMethod().Name + "().", ex)

@@ -100,7 +100,7 @@ Public Class SqlServerTests
         Assert.True(DBM.InsertLocation("Vault"))
         Global.Armory.My.Settings.DBName = DBName
         Dim Target As String = Path.Combine(Path.GetTempPath(), DBName & ".bak")
-        DBM.BackUpDatabase(Target)
+        Assert.True(DBM.BackUpDatabase(Target))
         Assert.True(File.Exists(Target))
         Assert.True(New FileInfo(Target).Length > 0)
         File.Delete(Target)

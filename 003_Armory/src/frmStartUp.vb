@@ -812,6 +812,7 @@ Public Class frmStartUp
         ' under it.
         Dim InventoryID As String = SysMgr.EncodeInventoryID
         Dim AssetList As List(Of AssetRecord) = Nothing
+        Dim DetailsInserted As Boolean = True
 
         'Get Employee Info
         Dim EmployeeInfo As String = ""
@@ -859,16 +860,17 @@ Public Class frmStartUp
 
                     If Not SysMgr.DBMgr.InsertInventoryDetail(a.TagID, InventoryID) Then
                         Logger.AppLogger.LogMsgUncond(Logger.LogLevel.Warning, "Error inserting inventory detail:  Unknown error")
+                        DetailsInserted = False
                     End If
                 Next
 
             Else
                 Logger.AppLogger.LogMsgUncond(Logger.LogLevel.Warning, "Error inserting Inventory Master:  Unknown error")
+                Return False
             End If
-            ' Failed master or detail inserts are only logged, and True is still returned, so the
-            ' caller moves the file to BackUp. False comes back only for a missing file or an
-            ' exception.
-            Return True
+            ' A failed master or detail insert returns False, as do a missing file and an
+            ' exception, so the caller leaves the file where it is for the next sync.
+            Return DetailsInserted
         Catch ex As Exception
             Logger.AppLogger.LogMsg(Logger.LogLevel.Warning, "Error Inserting handheld inventory:  " & NapexCommon.Utilities.getFullErrorMessage(ex))
         End Try

@@ -385,7 +385,8 @@ ThreadIdle:
     End Sub
 
     ''' <summary>
-    ''' Reads blocks 0 to 27, 4 bytes each, into a 112-byte buffer. It returns Nothing if any block
+    ''' Reads blocks 0 to 27 of the tag whose UID is pTagID, 4 bytes each, into a 112-byte buffer,
+    ''' addressed so that other tags in the field don't answer. It returns Nothing if any block
     ''' still fails after 5 attempts or if an exception occurs.
     ''' </summary>
     Private Function GetUserMemory(ByVal pTagID() As Byte) As Byte()
@@ -406,7 +407,7 @@ ThreadIdle:
                     ' TryCount is reset after each successful block, so every block gets its own 5
                     ' attempts.
                     Do While (TryCount < 5) And (Not bResultRead)
-                        bResultRead = S002Comm.ISOReadSingleBlock(CByte(BlockNumberRead), ULUserMemory, CByte(4))
+                        bResultRead = S002Comm.ISOReadSingleBlock(BitConverter.ToUInt64(pTagID, 0), CByte(BlockNumberRead), ULUserMemory, CByte(4))
 
                         If bResultRead Then
                             'Start with Result true the first pass

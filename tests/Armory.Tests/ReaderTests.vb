@@ -93,6 +93,16 @@ Public Class ReaderTests
             SpinWait.SpinUntil(Function() Not ctrl.AutoScanning, 5000)
             Assert.True(ctrl.WriteTag(UID, 0, Badge, False))
             Assert.Equal(Badge, File.ReadAllBytes(tagFile).Take(112).ToArray())
+
+            ' With a second tag in the field, each tag's memory is read from that tag.
+            Dim second As ULong = UID + 1UL
+            Dim memories As New Concurrent.ConcurrentDictionary(Of ULong, Byte())
+            AddHandler sysMgr.TagData, Sub(TID As ULong, UserMem As Byte()) memories(TID) = UserMem
+            File.WriteAllBytes(Path.Combine(field, second.ToString("X16")), Enumerable.Repeat(CByte(65), 128).ToArray())
+            ctrl.AutoScanning = True
+            Assert.True(SpinWait.SpinUntil(Function() memories.Count = 2, 20000), "the two tags' memory did not reach TagData")
+            Assert.Equal(Badge, memories(UID))
+            Assert.Equal(Enumerable.Repeat(CByte(65), 112).ToArray(), memories(second))
         Finally
             ctrl.ShutdownWithWait(5000)
             Process.GetProcessById(CInt(File.ReadAllText(Path.Combine(run, "S002Reader.pid")))).Kill()

@@ -20,7 +20,8 @@ Imports RenleTro.RFID.TagSys.L400
 ''' <summary>
 ''' Owns one reader connection driven from a ThreadManager worker thread (ThreadMain).
 ''' AutoScanning queues CtrlEvent commands for that thread, while the read and write methods
-''' call the reader directly on the caller's thread.
+''' call the reader directly on the caller's thread. Each of those calls, and each pass of the
+''' thread, holds the reader lock, so their commands don't interleave on the connection.
 ''' </summary>
 Public Class L400Controller
     Inherits ThreadManager
@@ -122,6 +123,7 @@ Public Class L400Controller
     Private mUseUSB As Boolean = False
 
     Private mAutoScanning As Boolean = False
+    Private mReaderLock As New Object
 
     Private mL400ControllerThread As Thread
     Private mAutoScanEvent As ManualResetEvent
@@ -326,7 +328,9 @@ Public Class L400Controller
 
         Try
 
-            mTagUserMemory = Me.GetUserMemory(TID)
+            SyncLock mReaderLock
+                mTagUserMemory = Me.GetUserMemory(TID)
+            End SyncLock
 
         Catch ex As Exception
             AppLogger.LogMsgUncond(LogLevel.ERR, "Error in L400InitEntry:  {0}", ex.Message)
@@ -349,7 +353,9 @@ Public Class L400Controller
 
         Dim TagDataStatus As Boolean = False
 
-        TagDataStatus = HandleWriteTagData(p1stBlock, NbrOfBlks, BlkData, TID)
+        SyncLock mReaderLock
+            TagDataStatus = HandleWriteTagData(p1stBlock, NbrOfBlks, BlkData, TID)
+        End SyncLock
 
         Return TagDataStatus
 
@@ -368,38 +374,40 @@ Public Class L400Controller
             Array.Reverse(TID)
             ' TagData must hold at least 112 bytes. Each 4-byte group is written reversed:
             ' bytes 4 to 7 go to block 1 as 7, 6, 5, 4.
-            For TagBlockPos As Integer = 0 To 27       ' 28 Tag Blocks to write ( 4 bytes per Tag Block ie: 112 / 4 = 28)
+            SyncLock mReaderLock
+                For TagBlockPos As Integer = 0 To 27       ' 28 Tag Blocks to write ( 4 bytes per Tag Block ie: 112 / 4 = 28)
 
-                For IndPos As Integer = 0 To 3            ' 0 to 3
-                    Data(IndPos) = TagData((TagBlockPos * 4) + IndPos)
-                Next
+                    For IndPos As Integer = 0 To 3            ' 0 to 3
+                        Data(IndPos) = TagData((TagBlockPos * 4) + IndPos)
+                    Next
 
-                Array.Reverse(Data)
+                    Array.Reverse(Data)
 
-                Status = False
-                WriteLvl = 0
+                    Status = False
+                    WriteLvl = 0
 
-                ' Up to 5 attempts per block, cycling RF after each failed one. The first
-                ' block that fails all 5 ends the write with False; blocks already written
-                ' stay on the tag.
-                Do Until (Status = True) Or (WriteLvl = 5)
-                    Status = L400Comm.ISO15693WriteSingleBlock(TagBlockPos, Data, TID)
-                    WriteLvl += 1
+                    ' Up to 5 attempts per block, cycling RF after each failed one. The first
+                    ' block that fails all 5 ends the write with False; blocks already written
+                    ' stay on the tag.
+                    Do Until (Status = True) Or (WriteLvl = 5)
+                        Status = L400Comm.ISO15693WriteSingleBlock(TagBlockPos, Data, TID)
+                        WriteLvl += 1
+                        If Status = False Then
+                            L400Comm.TurnRFOff()
+                            My.Application.DoEvents()
+                            L400Comm.TurnRFOn()
+                        End If
+                    Loop
+
                     If Status = False Then
-                        L400Comm.TurnRFOff()
-                        My.Application.DoEvents()
-                        L400Comm.TurnRFOn()
+                        TagWritten = False
+                        Return TagWritten
+                    Else
+                        TagWritten = True
                     End If
-                Loop
 
-                If Status = False Then
-                    TagWritten = False
-                    Return TagWritten
-                Else
-                    TagWritten = True
-                End If
-
-            Next
+                Next
+            End SyncLock
 
         Catch ex As Exception
             AppLogger.LogMsgUncond(LogLevel.ERR, "Error in L400InitEntry:  {0}", ex.Message)
@@ -451,103 +459,105 @@ Public Class L400Controller
 
         ' Writes are attempted only while the worker thread is running; otherwise Status stays
         ' False.
-        If Me.IsRunning Then
-            If TagData IsNot Nothing Then
+        SyncLock mReaderLock
+            If Me.IsRunning Then
+                If TagData IsNot Nothing Then
 
 
-                Dim Length As Long = myUTF8Encoding.GetByteCount(TagData)
-                Dim Interval As Long = BlockSize
-                Dim divisions As Short = CType(Length \ Interval, Short)
-                Dim extra As Long
-                Dim tag As String = "   "
+                    Dim Length As Long = myUTF8Encoding.GetByteCount(TagData)
+                    Dim Interval As Long = BlockSize
+                    Dim divisions As Short = CType(Length \ Interval, Short)
+                    Dim extra As Long
+                    Dim tag As String = "   "
 
-                ' Pads to a multiple of 4 with spaces: 10 UTF-8 bytes with BlockSize 4 gives
-                ' extra 2, so 2 spaces are added, making 12. This assumes BlockSize is 4, so 4
-                ' - extra stays between 1 and 3 and fits the three-space pad string.
-                Dim remainder As Long = Math.DivRem(Length, Interval, extra)
+                    ' Pads to a multiple of 4 with spaces: 10 UTF-8 bytes with BlockSize 4 gives
+                    ' extra 2, so 2 spaces are added, making 12. This assumes BlockSize is 4, so 4
+                    ' - extra stays between 1 and 3 and fits the three-space pad string.
+                    Dim remainder As Long = Math.DivRem(Length, Interval, extra)
 
-                If extra > 0 Then
-                    TagData = TagData + tag.Substring(0, 4 - extra)
-                End If
-
-                data8 = myUTF8Encoding.GetBytes(TagData)
-
-                ' This is the index of the last whole block, counted in UTF-8 bytes, so any
-                ' character that encodes to several bytes shifts it. For example, 12 bytes
-                ' give blocks 0 to 2.
-                cnt = (data8.Length \ BlockSize) - 1
-
-
-                ' This queues a stop for the worker thread; it does not stop a running scan
-                ' before the writes below.
-                AutoScanning = False
-
-                If WriteOptionFlag Then
-                    L400Comm.TagSetParam(TagType.Iso15693, 10, 1)
-                Else
-                    L400Comm.TagSetParam(TagType.Iso15693, 10, 0)
-                End If
-
-
-                L400Comm.RFIsOn(ScanOn)
-
-                If ScanOn = False Then
-                    ScanOn = L400Comm.TurnRFOn
-                End If
-
-                If ScanOn Then
-
-                    err = L400Comm.ReadIsReading(err)
-                    If err = True Then
-                        L400Comm.ReadStop()
+                    If extra > 0 Then
+                        TagData = TagData + tag.Substring(0, 4 - extra)
                     End If
 
-                    For pos As Integer = 0 To cnt
-                        Data(0) = data8(pos * 4)
-                        Data(1) = data8(pos * 4 + 1)
-                        Data(2) = data8(pos * 4 + 2)
-                        Data(3) = data8(pos * 4 + 3)
+                    data8 = myUTF8Encoding.GetBytes(TagData)
 
-                        Array.Reverse(Data)
+                    ' This is the index of the last whole block, counted in UTF-8 bytes, so any
+                    ' character that encodes to several bytes shifts it. For example, 12 bytes
+                    ' give blocks 0 to 2.
+                    cnt = (data8.Length \ BlockSize) - 1
 
-                        ' Up to five attempts, the last two after an RF off/on cycle. A block
-                        ' that fails all five returns False at once, skipping the TurnRFOff at
-                        ' the end.
-                        Status = L400Comm.ISO15693WriteSingleBlock(pos, Data, ID8)
-                        If Status = False Then
+
+                    ' This queues a stop for the worker thread. The reader lock keeps the
+                    ' thread's polls off the reader until the writes below are done.
+                    AutoScanning = False
+
+                    If WriteOptionFlag Then
+                        L400Comm.TagSetParam(TagType.Iso15693, 10, 1)
+                    Else
+                        L400Comm.TagSetParam(TagType.Iso15693, 10, 0)
+                    End If
+
+
+                    L400Comm.RFIsOn(ScanOn)
+
+                    If ScanOn = False Then
+                        ScanOn = L400Comm.TurnRFOn
+                    End If
+
+                    If ScanOn Then
+
+                        err = L400Comm.ReadIsReading(err)
+                        If err = True Then
+                            L400Comm.ReadStop()
+                        End If
+
+                        For pos As Integer = 0 To cnt
+                            Data(0) = data8(pos * 4)
+                            Data(1) = data8(pos * 4 + 1)
+                            Data(2) = data8(pos * 4 + 2)
+                            Data(3) = data8(pos * 4 + 3)
+
+                            Array.Reverse(Data)
+
+                            ' Up to five attempts, the last two after an RF off/on cycle. A block
+                            ' that fails all five returns False at once, skipping the TurnRFOff at
+                            ' the end.
                             Status = L400Comm.ISO15693WriteSingleBlock(pos, Data, ID8)
-                        End If
+                            If Status = False Then
+                                Status = L400Comm.ISO15693WriteSingleBlock(pos, Data, ID8)
+                            End If
 
-                        If Status = False Then
-                            Status = L400Comm.ISO15693WriteSingleBlock(pos, Data, ID8)
-                        End If
+                            If Status = False Then
+                                Status = L400Comm.ISO15693WriteSingleBlock(pos, Data, ID8)
+                            End If
 
-                        If Status = False Then
-                            L400Comm.TurnRFOff()
-                            L400Comm.TurnRFOn()
-                            Status = L400Comm.ISO15693WriteSingleBlock(pos, Data, ID8)
-                        End If
+                            If Status = False Then
+                                L400Comm.TurnRFOff()
+                                L400Comm.TurnRFOn()
+                                Status = L400Comm.ISO15693WriteSingleBlock(pos, Data, ID8)
+                            End If
 
-                        If Status = False Then
-                            L400Comm.TurnRFOff()
-                            L400Comm.TurnRFOn()
-                            Status = L400Comm.ISO15693WriteSingleBlock(pos, Data, ID8)
-                        End If
+                            If Status = False Then
+                                L400Comm.TurnRFOff()
+                                L400Comm.TurnRFOn()
+                                Status = L400Comm.ISO15693WriteSingleBlock(pos, Data, ID8)
+                            End If
 
-                        If Status = False Then
-                            Return Status
-                        End If
+                            If Status = False Then
+                                Return Status
+                            End If
 
-                    Next
+                        Next
+
+                    End If
 
                 End If
+
 
             End If
 
-
-        End If
-
-        L400Comm.TurnRFOff()
+            L400Comm.TurnRFOff()
+        End SyncLock
 
         Return Status
 
@@ -577,19 +587,21 @@ Public Class L400Controller
 
             Try
 
-                If mIsConnected Then
+                SyncLock mReaderLock
+                    If mIsConnected Then
 
-                    While Not mCommandQueue.IsEmpty
-                        ProcessCommandQueue(mCommandQueue.Dequeue())
-                    End While
+                        While Not mCommandQueue.IsEmpty
+                            ProcessCommandQueue(mCommandQueue.Dequeue())
+                        End While
 
-                    If mAutoScanning Then
-                        GetTagsThreadEntry()
+                        If mAutoScanning Then
+                            GetTagsThreadEntry()
+                        End If
+
+                    Else
+                        L400InitEntry()
                     End If
-
-                Else
-                    L400InitEntry()
-                End If
+                End SyncLock
 
                 ' Besides checking for shutdown, this 100 ms wait paces polling. While
                 ' auto-scanning, the poll event stays set, so WaitAny below returns at once
@@ -614,14 +626,16 @@ Public Class L400Controller
                 Select Case WaitHandle.WaitAny(waitHandles, mWakeupInterval, False)
 
                     Case WaitHandle.WaitTimeout
-                        If Not mL400.SystemGetInformation(Nothing) Then
-                            mErrorCode = mL400.LastStatusCode
-                            mErrorMessage = mL400.LastStatusMessage
+                        SyncLock mReaderLock
+                            If Not mL400.SystemGetInformation(Nothing) Then
+                                mErrorCode = mL400.LastStatusCode
+                                mErrorMessage = mL400.LastStatusMessage
 
-                            RaiseEvent StatusChange(Me, ReaderTask.Errored)
+                                RaiseEvent StatusChange(Me, ReaderTask.Errored)
 
-                            mIsConnected = False
-                        End If
+                                mIsConnected = False
+                            End If
+                        End SyncLock
 
                     Case Else
 

@@ -201,7 +201,8 @@ Public Class S004Comm
                     bRV = True
                 End If
             Else
-                bRV = True
+                ' No ISO response came back, so there is nothing for the caller to read.
+                mError = 1
             End If
         End If
         Return bRV

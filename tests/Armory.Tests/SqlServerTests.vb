@@ -85,6 +85,7 @@ Public Class SqlServerTests
             Assert.Equal(2, Mgr.ExecuteNonQuery("Update Locations Set RowTransferred = 1"))
             Assert.Equal("Range", Mgr.ExecuteSingleItemQuery("Select LocationName From Locations Order By LocationName"))
             Assert.Null(Mgr.ExecuteSingleItemQuery("Select LocationName From Locations Where LocationName = 'None'"))
+            Assert.Null(SqlManager.GetStringValue(Mgr.ExecuteSingleItemQuery("Select LocationName From Locations Where LocationName = 'None'"), "none", True))
             Assert.Equal(2, Mgr.ExecuteCountQuery("Select Count(*) From Locations Where RowTransferred = 1"))
             ' A failing statement is logged and gives -1.
             Assert.Equal(-1, Mgr.ExecuteNonQuery("Insert Into NoSuchTable (X) Values (1)"))

@@ -270,9 +270,9 @@ Namespace Data
         '----------------------------------------------------------------------------------------------------------------------------------------
         Public Shared Function GetStringValue(ByVal Item As Object, ByVal NULLValue As String, Optional ByVal TrimValue As Boolean = False) As String
             ' Only DBNull maps to NULLValue. A Nothing item, such as the no-row result of
-            ' ExecuteSingleItemQuery, goes through CType instead.
+            ' ExecuteSingleItemQuery, goes through CType instead and gives Nothing, trimmed or not.
             If Convert.IsDBNull(Item) Then Return NULLValue
-            If TrimValue Then
+            If TrimValue AndAlso Item IsNot Nothing Then
                 Return CType(Item, String).Trim
             Else
                 Return CType(Item, String)

@@ -117,6 +117,10 @@ Public Class LibraryTests
             Tb.Text = "7"
             Assert.True(Fv.IsControlValid(Tb))
             Assert.Equal(Color.White, Tb.BackColor)
+            ' A Long rule takes a negative value within its range.
+            Dim LongTb As New TextBox()
+            Fv.AddLong(LongTb, -5, -10, 10)
+            Assert.True(Fv.IsControlValid(LongTb))
         End Using
     End Sub
 

@@ -517,8 +517,8 @@ Namespace Windows.Forms
             End Sub
 
             Public Overrides Sub OnKeyPress(ByVal Ctrl As System.Windows.Forms.Control, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-                ' This is the same digit-only key filter as the unsigned rule.
-                e.Handled = Not (Char.IsControl(e.KeyChar) OrElse Char.IsDigit(e.KeyChar))
+                ' The unsigned rule's digit-only key filter, with the minus sign as well.
+                e.Handled = Not (Char.IsControl(e.KeyChar) OrElse Char.IsDigit(e.KeyChar) OrElse e.KeyChar = "-"c)
             End Sub
 
             Public Overrides Function DoValidation(ByVal Ctrl As System.Windows.Forms.Control) As Boolean
@@ -528,8 +528,9 @@ Namespace Windows.Forms
 
                 Dim iStr As String = Ctrl.Text
 
-                ' As with the unsigned rule, only ASCII digits reach TryParse.
-                If Not System.Text.RegularExpressions.Regex.IsMatch(iStr, "^[0123456789]+$") Then
+                ' As with the unsigned rule, only ASCII digits, here after an optional minus sign,
+                ' reach TryParse.
+                If Not System.Text.RegularExpressions.Regex.IsMatch(iStr, "^-?[0123456789]+$") Then
                     Return False
                 End If
 

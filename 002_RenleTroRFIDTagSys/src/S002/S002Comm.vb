@@ -1559,6 +1559,11 @@ Namespace S002
 
             If Not IsConnected Then Throw New InvalidOperationException("Reader is Not Connected")
 
+            Dim bw As New ByteWriter(False)
+            bw.Write(TimeSlotsToRefresh)
+            bw.Write(CByte(RefreshAction))
+            cmd.SetData(bw.Data)
+
             If TxCmdRxRsp(cmd, rsp) Then
                 If rsp.IsError Then
                     mError = CByte(rsp.ErrId)

@@ -218,7 +218,7 @@ Public Class PxComm
     End Function
     Public Function SetIO(ByVal OutPutState As Boolean) As Boolean
         SetIO = False
-        Dim Cmd = New PxCommand(CommandId.GetIO)
+        Dim Cmd = New PxCommand(CommandId.SetIO)
         Dim Rsp As PxResponse = Nothing
 
         Dim bw As New ByteWriter(False)

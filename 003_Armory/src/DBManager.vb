@@ -559,8 +559,9 @@ Public Class DBManager
                 Exit Function
             End If
 
-            ' Each table is handled on its own. An error in one table is logged, the remaining
-            ' tables are still processed, and the sync then reports that not all data went across.
+            ' Each table is handled on its own. An error in one table (already logged where it was
+            ' thrown) doesn't stop the remaining tables, and the sync then reports that not all
+            ' data went across.
             For Each _dt In DBTables
                 Try
                     If _dt.ToUpper = "ASSETS" Then
@@ -576,7 +577,6 @@ Public Class DBManager
                     End If
                 Catch ex As Exception
                     AllTransferred = False
-                    AppLogger.LogMsg(Logger.LogLevel.Error, "Error transferring " + _dt + ":  " + getFullErrorMessage(ex))
                 End Try
             Next
 
